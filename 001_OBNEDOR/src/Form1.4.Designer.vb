@@ -1,0 +1,57 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents lblLive As System.Windows.Forms.Label
+    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxSourceCaption As System.Windows.Forms.TextBox
+    Friend WithEvents TextBoxSourceFile As System.Windows.Forms.TextBox
+    Friend WithEvents TextBoxSourceRow As System.Windows.Forms.TextBox
+    Friend WithEvents btnDeleteSource As System.Windows.Forms.Button
+    Friend WithEvents btnSaveSource As System.Windows.Forms.Button
+    Friend WithEvents btnUndoSource As System.Windows.Forms.Button
+    Friend WithEvents PictureBoxSource As System.Windows.Forms.PictureBox
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxLinkPersonSource As System.Windows.Forms.TextBox
+    Friend WithEvents btnSeeFile As System.Windows.Forms.Button
+    Friend WithEvents TextBoxLinkPersonSourceRow As System.Windows.Forms.TextBox
+    Friend WithEvents btnSeeOthersLinkedToSource As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItemProjectNotes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItemSeePictureFiles As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuNew As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItemRename As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripCboNames As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripMenuItemDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrintPrivateNotesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnUploadFiles As System.Windows.Forms.Button
+    Friend WithEvents btnUploadMedia As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItemOptions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnSeeWebFolder As Button
+    Friend WithEvents ToolStripMenuItemWebFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxBriefNote As System.Windows.Forms.TextBox
+    Friend WithEvents btnHome As System.Windows.Forms.Button
+    Friend WithEvents btnBack As System.Windows.Forms.Button
+    Friend WithEvents btnForward As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItemImport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents ToolStripMenuItemPrivacyRules As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStripSiblings As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Column39 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column40 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column41 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column42 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column43 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column46 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents btnStop As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuNewCopy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnPrint As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItemExportGedcom As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblHowMany As System.Windows.Forms.Label
+    Friend WithEvents TextBoxFindID As System.Windows.Forms.TextBox
+End Class
