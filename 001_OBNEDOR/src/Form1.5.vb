@@ -3,14 +3,6 @@ Option Compare Text
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' This notice is for when the person count is under the trial limit. The add still goes ahead
-    ''' after it, while at the limit a different message is shown and the add is refused.
-    ''' </summary>
-    Private Const sNOTLICENSED As String = "The trial version of OBNEDOR allows 2 families, each with a maximum of 10 people." & vbCrLf & vbCrLf & _
-"If you upgrade you will receive a Key Code that will allow unlimited families and people." & vbCrLf & vbCrLf & _
-"Using the menu bar above, click Help > Upgrade"
-
     Private Sub btnSibling_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSibling.Click
         Try
             ' Or evaluates both flags, and either one pending blocks the add, so every change must

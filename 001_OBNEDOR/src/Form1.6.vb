@@ -21,7 +21,7 @@ Partial Public Class Form1
             '
             '---- no changes must be pending
             If gbChanged Or gbSourceChanged Then
-                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, msAPPNAME)
+                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, MB)
                 Exit Sub
             End If
             '
@@ -29,12 +29,12 @@ Partial Public Class Form1
                 ' An unlicensed copy with fewer than 10 person rows shows the licence notice and
                 ' then carries on. At 10 or more it stops here.
                 If gArrPerson.GetUpperBound(1) < 10 Then
-                    MsgBox(sNOTLICENSED, MsgBoxStyle.Information, msAPPNAME)
+                    MsgBox(sNOTLICENSED, MsgBoxStyle.Information, MB)
                 Else
                     '
                     MsgBox("The trial version of OBNEDOR allows 2 families, each with a maximum of 10 people." & _
                             vbNewLine & vbNewLine & "By upgrading you will receive a Key Code that will remove these limitations." & _
-                            vbNewLine & vbNewLine & "Using the menu bar above, click Help > Upgrade", MsgBoxStyle.Information, msAPPNAME)
+                            vbNewLine & vbNewLine & "Using the menu bar above, click Help > Upgrade", MsgBoxStyle.Information, MB)
                     Exit Sub
                     '
                 End If
@@ -62,7 +62,7 @@ Partial Public Class Form1
             ifrmChildAddPerson.ShowDialog()
             '
         Catch ex As Exception
-            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, MB)
         End Try
         '
     End Sub
@@ -102,14 +102,14 @@ Partial Public Class Form1
             '
             '---- no changes must be pending
             If gbChanged Or gbSourceChanged Then
-                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, msAPPNAME)
+                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, MB)
                 Exit Sub
             End If
             '
             iResult1 = MsgBox("Are you sure you want to delete " & TextBoxName.Text & "?", MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, _
                                  "OBNEDOR - Delete")
             If iResult1 = MsgBoxResult.No Then Exit Sub
-            If MsgBox("Are you absolutely sure? This action cannot be undone.", MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, msAPPNAME) = MsgBoxResult.No Then Exit Sub
+            If MsgBox("Are you absolutely sure? This action cannot be undone.", MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, MB) = MsgBoxResult.No Then Exit Sub
             '
             sID = gArrPerson(0, giFocalRow)
             '
@@ -140,7 +140,7 @@ Partial Public Class Form1
             StartFromScratch()
             '
         Catch ex As Exception
-            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, MB)
         End Try
         '
     End Sub
@@ -160,7 +160,7 @@ Partial Public Class Form1
             '
             '---- no changes must be pending
             If gbChanged Or gbSourceChanged Then
-                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, msAPPNAME)
+                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, MB)
                 Exit Sub
             End If
             '
@@ -180,7 +180,7 @@ Partial Public Class Form1
             End If
             '
         Catch ex As Exception
-            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, MB)
         End Try
         '
     End Sub
@@ -200,14 +200,14 @@ Partial Public Class Form1
             '
             '---- no changes must be pending
             If gbChanged Or gbSourceChanged Then
-                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, msAPPNAME)
+                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, MB)
                 Exit Sub
             End If
             '
             sMessage = "Be aware that a mistake here will have serious consequences - your tree will be WRONG!" & vbCrLf & vbCrLf & _
                            "This option is only appropriate if the father of this person is already in the database." & vbCrLf & vbCrLf & _
                             "Do you want to change the ID of this person's father?"
-            iResult1 = MsgBox(sMessage, MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, msAPPNAME)
+            iResult1 = MsgBox(sMessage, MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, MB)
             ' This only unlocks the father ID box. No data changes until the box is edited.
             If iResult1 = MsgBoxResult.Yes Then
                 TextBoxFatherID.ReadOnly = False
@@ -216,7 +216,7 @@ Partial Public Class Form1
             End If
             '
         Catch ex As Exception
-            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, MB)
         End Try
         '
     End Sub
@@ -235,14 +235,14 @@ Partial Public Class Form1
             '
             '---- no changes must be pending
             If gbChanged Or gbSourceChanged Then
-                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, msAPPNAME)
+                MsgBox("You cannot carry on until your changes have been saved or cancelled.", MsgBoxStyle.OkOnly, MB)
                 Exit Sub
             End If
             '
             sMessage = "Be aware that a mistake here will have serious consequences - your tree will be WRONG!" & vbCrLf & vbCrLf & _
                            "This option is only appropriate if the mother of this person is already in the database." & vbCrLf & vbCrLf & _
                             "Do you want to change the ID of this person's mother?"
-            iResult1 = MsgBox(sMessage, MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, msAPPNAME)
+            iResult1 = MsgBox(sMessage, MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation, MB)
             ' This only unlocks the mother ID box. No data changes until the box is edited.
             If iResult1 = MsgBoxResult.Yes Then
                 TextBoxMotherID.ReadOnly = False
@@ -251,7 +251,7 @@ Partial Public Class Form1
             End If
             '
         Catch ex As Exception
-            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, MB)
         End Try
         '
     End Sub
@@ -292,7 +292,7 @@ Partial Public Class Form1
             fAboutBox1.ShowDialog()
             '
         Catch ex As Exception
-            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, MB)
         End Try
         '
     End Sub
@@ -382,7 +382,7 @@ Partial Public Class Form1
             End If
             '
             If gbSourceChanged Then
-                MsgBox("Please save or cancel changes.", MsgBoxStyle.OkOnly, msAPPNAME)
+                MsgBox("Please save or cancel changes.", MsgBoxStyle.OkOnly, MB)
                 Exit Sub
             End If
             '
@@ -509,7 +509,7 @@ Partial Public Class Form1
             End If
             '
         Catch ex As Exception
-            MsgBox("DataGridRowMove: 1 A problem has occurred trying to show the Source.", MsgBoxStyle.OkOnly, msAPPNAME)
+            MsgBox("DataGridRowMove: 1 A problem has occurred trying to show the Source.", MsgBoxStyle.OkOnly, MB)
         End Try
         '
         '----------------------------------------------------------
@@ -698,7 +698,7 @@ Partial Public Class Form1
             End With
             '
         Catch ex As Exception
-            MsgBox("Can't add a source like this.", MsgBoxStyle.Information, msAPPNAME)
+            MsgBox("Can't add a source like this.", MsgBoxStyle.Information, MB)
         End Try
         '
     End Sub

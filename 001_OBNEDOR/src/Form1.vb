@@ -30,6 +30,7 @@ Partial Public Class Form1
     ''' </summary>
     Private iClickedRow As Integer
     Private mbDoubleClicked As Boolean
+    Private sHyperlink As String = ""
     ''' <summary>
     ''' Being a Const, the value is copied into each use when compiled. Changing it changes every
     ''' label or comparison in this class that refers to it.

@@ -455,6 +455,23 @@ Partial Module Module1
         End Try
     End Function
     ''' <summary>
+    ''' The IDs of the children of every ID in aParentIDs, in turn, followed by one spare slot, for
+    ''' the large page's generations below the centre person. A 0 is a spare slot, not a person.
+    ''' </summary>
+    Public Function GetChildrenArray(ByVal aParentIDs() As Integer) As Integer()
+        Dim aChildren(0) As Integer
+        For Each iParentID As Integer In aParentIDs
+            If iParentID > 0 Then
+                Dim tmp(,) As String = GetChildrenArray(CStr(iParentID))
+                For iLoop As Integer = 0 To tmp.GetUpperBound(1)
+                    aChildren(aChildren.GetUpperBound(0)) = CInt(tmp(0, iLoop))
+                    ReDim Preserve aChildren(aChildren.GetUpperBound(0) + 1)
+                Next
+            End If
+        Next
+        Return aChildren
+    End Function
+    ''' <summary>
     ''' Builds a 4 x N array with one column per relative: row 0 ID, row 1 x (collateral distance),
     ''' row 2 y (generations, negative above the focal person), row 3 sex. Column 0 is the focal
     ''' person at (0, 0). Returns Nothing on error.

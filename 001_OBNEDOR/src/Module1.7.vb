@@ -328,7 +328,7 @@ Partial Module Module1
     ''' Writes a GEDCOM 5.5 file: the header, one INDI per person, one FAM per marriage, one SOUR
     ''' per source, then TRLR. str only forms part of the file name.
     ''' </summary>
-    Public Sub ExportGedcom1(str As String)
+    Public Sub ExportGedcom(str As String)
         Dim iPerson As Integer
         Dim i As Integer
         Dim sID As String

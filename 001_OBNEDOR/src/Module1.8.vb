@@ -3,9 +3,6 @@ Imports System.IO.Compression
 
 Partial Module Module1
 
-    Public Const ERRORSUFFIX As String = vbCrLf & vbCrLf & "Click OK to send this error for analysis? " & vbCrLf & _
-    "This will help to improve the program." & vbCrLf & "No private data will be sent."
-    
     Public Function MakeComboItem(ByVal iCount As Integer) As String
 
         'get the adapted in a string format

@@ -13,10 +13,6 @@ Partial Public Class fDialogueExport
     ' A CONST for MAX_PATH for FindExecutable. '
     Private Const MAX_PATH As Integer = 260
 
-    'FindExecutable is the function that can retrieve the file association for '
-    ' the filetype in question. FindExecutable returns this information as a '
-    ' string that it takes from the Windows Registry. '
-    Private Declare Auto Function FindExecutable Lib "shell32.dll" (ByVal lpFile As String, ByVal lpDirectory As String, ByVal lpResult As Text.StringBuilder) As Int32
 
     ' This wrapper for FindExecutable '
     ' will retrieve the default Windows program file association for a specified filetype. '

@@ -170,4 +170,7 @@ Partial Public Class fDialogueExport
             MsgBox("Oops we have a problem!")
         End Try
     End Sub
+
+    Private Sub Contribute()
+    End Sub
 End Class

@@ -1,0 +1,3 @@
+Public Class fAddSourceDialog
+
+End Class

@@ -1,0 +1,3 @@
+Public Class fBrowser
+
+End Class

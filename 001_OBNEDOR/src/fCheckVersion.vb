@@ -1,0 +1,3 @@
+Public Class fCheckVersion
+
+End Class

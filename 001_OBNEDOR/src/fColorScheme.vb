@@ -1,0 +1,3 @@
+Public Class fColorScheme
+
+End Class

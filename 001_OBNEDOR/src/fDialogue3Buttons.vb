@@ -1,0 +1,3 @@
+Public Class fDialogue3Buttons
+
+End Class

@@ -1,0 +1,3 @@
+Public Class fImportXYX
+
+End Class

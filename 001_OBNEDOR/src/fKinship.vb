@@ -1,0 +1,3 @@
+Public Class fKinship
+
+End Class

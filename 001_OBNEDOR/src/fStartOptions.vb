@@ -1,0 +1,3 @@
+Public Class fStartOptions
+
+End Class

@@ -1,0 +1,3 @@
+Public Class fTopmost
+
+End Class

@@ -1,0 +1,3 @@
+Public Class frmFindHelp
+
+End Class
