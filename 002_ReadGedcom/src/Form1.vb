@@ -929,7 +929,8 @@ Public Class Form1
 
             '-----Part II---------
             '-----Keep track of file so each file copied once only------
-            c = 0
+            '-----Link IDs start at 0, so -1 stands for none written yet------
+            c = -1
             strDestPath = gsFilePath & "families\" & gsFamilyName & "\source.xyt"
             '----Although the file is opened with sw, begin overwrites----------
             Using sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(strDestPath, False)

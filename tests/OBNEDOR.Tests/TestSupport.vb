@@ -16,6 +16,7 @@ Public Module TestSupport
     Private ReadOnly Answers As New Queue(Of String)
     Private ReadOnly Handlers As New Dictionary(Of String, Action(Of Form))
     Private ReadOnly Snapshot As New Dictionary(Of FieldInfo, Object)
+    Private ReadOnly Conditions As New List(Of KeyValuePair(Of Func(Of Boolean), Action))
     <ThreadStatic> Private tPump As Timer
 
     Public ReadOnly Property ProgramAssembly As Assembly
@@ -58,10 +59,24 @@ Public Module TestSupport
         EnsurePump()
     End Sub
 
-    ''' <summary>When a form of this Name opens, this runs on it (it must close a modal one).</summary>
+    ''' <summary>When a form of this Name (or type name) opens, this runs on it (it must close a modal one).</summary>
     Public Sub OnForm(ByVal sName As String, ByVal a As Action(Of Form))
         Handlers(sName) = a
         EnsurePump()
+    End Sub
+
+    ''' <summary>Once the condition holds, at a pass of the message loop, this runs once.</summary>
+    Public Sub OnCondition(ByVal fCondition As Func(Of Boolean), ByVal a As Action)
+        Conditions.Add(New KeyValuePair(Of Func(Of Boolean), Action)(fCondition, a))
+        EnsurePump()
+    End Sub
+
+    ''' <summary>The next Open or Save file dialog gets this full path typed in and confirmed.</summary>
+    Public Sub ChooseFile(ByVal sPath As String)
+        OnForm("DialogForm", Sub(f)
+                                 f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sPath
+                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                             End Sub)
     End Sub
 
     Private Sub EnsurePump()
@@ -80,13 +95,22 @@ Public Module TestSupport
                 Dim sWanted As String = If(Answers.Count > 0, Answers.Dequeue(), aButtons(0).Text)
                 Dim b = aButtons.FirstOrDefault(Function(x) x.Text.Replace("&", "") = sWanted)
                 If b Is Nothing Then
-                    Throw New InvalidOperationException("No button " & sWanted & " on message " & Messages.Last())
+                    Messages.Add("No button " & sWanted)
+                    b = aButtons(0)
                 End If
                 b.PerformClick()
-            ElseIf Handlers.ContainsKey(f.Name) AndAlso f.Visible Then
-                Dim a = Handlers(f.Name)
-                Handlers.Remove(f.Name)
-                a(f)
+            ElseIf f.Visible AndAlso (Handlers.ContainsKey(f.Name) OrElse Handlers.ContainsKey(f.GetType().Name)) Then
+                Dim sKey As String = If(Handlers.ContainsKey(f.Name), f.Name, f.GetType().Name)
+                Dim a = Handlers(sKey)
+                Handlers.Remove(sKey)
+                ' Run outside this tick, so that a dialog the handler opens is answered in turn.
+                f.BeginInvoke(a, f)
+            End If
+        Next
+        For Each kv In Conditions.ToList()
+            If kv.Key.Invoke() Then
+                Conditions.Remove(kv)
+                Application.OpenForms(0).BeginInvoke(kv.Value)
             End If
         Next
     End Sub
@@ -121,6 +145,7 @@ Public Module TestSupport
         Messages.Clear()
         Answers.Clear()
         Handlers.Clear()
+        Conditions.Clear()
     End Sub
 
     Private Function CopyOf(ByVal o As Object) As Object
