@@ -21,6 +21,7 @@ Partial Public Class Form1
             iRow = GetInteger(TextBoxCurrentRow.Text)
             TextBoxSurname.Text = gArrPerson(2, iRow)
             TextBoxOtherSurname.Text = gArrPerson(3, iRow)
+            TextBoxXML.Text = gArrPerson(3, iRow)
             TextBoxForename.Text = gArrPerson(4, iRow)
             TextBoxWhereBorn.Text = gArrPerson(5, iRow)
             ComboBoxSex.Text = gArrPerson(6, iRow)

@@ -633,13 +633,17 @@ Partial Public Class Form1
                     ' If neither exists, the picture is cleared and its Tag is emptied.
                     If My.Computer.FileSystem.FileExists(gsFamilyPath & gArrSource(1, iSourceRow)) Then
                         .PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-                        MyImage = New Bitmap(gsFamilyPath & gArrSource(1, iSourceRow))
+                        Using stream As System.IO.Stream = System.IO.File.OpenRead(gsFamilyPath & gArrSource(1, iSourceRow))
+                            MyImage = Drawing.Image.FromStream(stream)
+                        End Using
                         .PictureBox1.Image = MyImage
                         '
                         .PictureBox1.Tag = gsFamilyPath & gArrSource(1, iSourceRow)
                     ElseIf My.Computer.FileSystem.FileExists(gArrSource(1, iSourceRow)) Then
                         .PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-                        MyImage = New Bitmap(gArrSource(1, iSourceRow))
+                        Using stream As System.IO.Stream = System.IO.File.OpenRead(gArrSource(1, iSourceRow))
+                            MyImage = Drawing.Image.FromStream(stream)
+                        End Using
                         .PictureBox1.Image = MyImage
                         '
                         .PictureBox1.Tag = gArrSource(1, iSourceRow)

@@ -11,8 +11,7 @@ Public Class fAscendants
     Private dpi As System.Drawing.Graphics = Me.CreateGraphics
     '***************************************************************
     Private Sub ShowAscendantImage(ByVal fileToDisplay As String)
-        ' A Bitmap built from a path keeps the file open until it is disposed, so the previous one
-        ' is released first.
+        ' The previous picture is disposed before the next is loaded.
         If MyImage Is Nothing Then
         Else
             MyImage.Dispose()
@@ -25,7 +24,9 @@ Public Class fAscendants
         If My.Computer.FileSystem.FileExists(myPath & fileToDisplay) Then
 
             PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-            MyImage = New Bitmap(myPath & fileToDisplay)
+            Using stream As System.IO.Stream = System.IO.File.OpenRead(myPath & fileToDisplay)
+                MyImage = Drawing.Image.FromStream(stream)
+            End Using
             PictureBox1.Image = MyImage
         Else
             ' A Nothing image is what makes seeAscendants try the next file extension.

@@ -6,11 +6,14 @@ Public Class frmOpenFile
         'Open the matching text in a textbox
         Try
 
-            ' Files that are not readable images make the Bitmap constructor throw, and the catch
+            ' Files that are not readable images make Image.FromStream throw, and the catch
             ' below clears the picture instead.
             If My.Computer.FileSystem.FileExists(fileToDisplay) Then
                 Me.PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-                Dim bmp1 As Bitmap = New Bitmap(fileToDisplay)
+                Dim bmp1 As Bitmap
+                Using stream As System.IO.Stream = System.IO.File.OpenRead(fileToDisplay)
+                    bmp1 = Drawing.Image.FromStream(stream)
+                End Using
                 Me.PictureBox1.Image = bmp1
             Else
                 Me.PictureBox1.Image = Nothing
