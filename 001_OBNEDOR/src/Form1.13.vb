@@ -80,6 +80,7 @@ Partial Public Class Form1
                     End With
                 End If
             Next i
+            If DataGridViewChildren.RowCount > 0 Then DataGridViewChildren.CurrentCell = DataGridViewChildren.Rows(0).Cells(2)
         Catch ex As Exception
             MsgBox(Err.Description, , "Get Children")
         End Try
@@ -122,6 +123,7 @@ Partial Public Class Form1
                     End If
                 End If
             Next i
+            If DataGridViewSpouse.RowCount > 0 Then DataGridViewSpouse.CurrentCell = DataGridViewSpouse.Rows(0).Cells(2)
         Catch ex As Exception
             MsgBox(Err.Description, , "Get Spouse")
         End Try
@@ -164,6 +166,7 @@ Partial Public Class Form1
                     End If
                 End If
             Next i
+            If DataGridViewOther.RowCount > 0 Then DataGridViewOther.CurrentCell = DataGridViewOther.Rows(0).Cells(2)
         Catch ex As Exception
             MsgBox(Err.Description, , "Get Other")
         End Try
@@ -205,6 +208,7 @@ Partial Public Class Form1
                     End If
                 End If
             Next i
+            If DataGridViewSource.RowCount > 0 Then DataGridViewSource.CurrentCell = DataGridViewSource.Rows(0).Cells(1)
         Catch ex As Exception
             MsgBox(Err.Description, , "Get Source")
         End Try
