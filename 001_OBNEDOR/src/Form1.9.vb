@@ -16,6 +16,7 @@ Partial Public Class Form1
                 Exit Sub
             End If
             giFocalRow = 0
+            giStartPerson = 0   'so that StartFromScratch reads the start person from obnedor.cnf again
             StartFromScratch()
         Catch ex As Exception
             MsgBox(Err.Description)

@@ -185,4 +185,132 @@ Public Class PersonViewTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub UnlockedUuidRefusesADuplicate()
+        Dim f1 = StartWithFamily()
+        Try
+            Dim sBob As String = Person(16, BOB)
+            Dim tUUID = CType(Box(f1, "TextBoxUUID"), TextBox)
+            Answer("OK")
+            Click(f1, "btnEditUUID")
+            Assert.False(tUUID.ReadOnly)
+            tUUID.SelectAll()
+            tUUID.SelectedText = Person(16, 4)
+            Assert.Equal("Sue Smith (ID 4) already has this UUID" & vbCrLf & "Two people cannot have the same UUID.", Messages.Last())
+            Assert.Equal(sBob, tUUID.Text)
+            Assert.False(CBool(Global_("gbChanged")))
+            Assert.Equal(sBob, Person(16, BOB))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AlwaysStartWithThisPersonAndHome()
+        Dim f1 = StartWithFamily()
+        Try
+            Answer("OK")
+            Click(f1, "btnStart")
+            Assert.Contains("StartID=3", File.ReadAllText(CStr(Global_("gsFilePath")).Replace("\", "/") & "obnedor.cnf"))
+            CloseAll()
+            f1 = StartForm1(False)
+            Assert.Equal("3", Box(f1, "TextBoxID").Text)
+            Click(f1, "TextBoxMother")
+            Assert.Equal("2", Box(f1, "TextBoxID").Text)
+            Click(f1, "btnHome")
+            Assert.Equal("3", Box(f1, "TextBoxID").Text)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeletePersonRemovesThemAndTheirLinks()
+        Dim f1 = StartWithFamily()
+        Try
+            f1.DoubleClickPerson(5)
+            Answer("Yes", "Yes")
+            Click(f1, "btnDelete")
+            Assert.DoesNotContain("Kate", File.ReadAllText(FamilyFolder() & "people.xml"))
+            Assert.DoesNotContain("<MaleID>3</MaleID>", File.ReadAllText(FamilyFolder() & "marriages.xml"))
+            f1.DoubleClickPerson(BOB)
+            Assert.Equal(0, Grid(f1, "DataGridViewSpouse").RowCount)
+            Assert.Equal("Dan Smith", Names(Grid(f1, "DataGridViewChildren")))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrivacyLevelIsSavedWithThePerson()
+        Dim f1 = StartWithFamily()
+        Try
+            CType(Box(f1, "ComboBoxHide"), ComboBox).SelectedItem = "Hide"
+            Click(f1, "btnSave")
+            Assert.Contains("<LevelOfHide>Hide</LevelOfHide>", File.ReadAllText(FamilyFolder() & "people.xml"))
+            Assert.Equal(Drawing.Color.DarkGray, f1.BackColor)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NotesShowOnTheNotesTab()
+        Dim f1 = StartWithFamily()
+        Try
+            Assert.True(Box(f1, "lblHasNotes").Visible)
+            Click(f1, "lblHasNotes")
+            Assert.Equal(1, CType(Box(f1, "TabControl1"), TabControl).SelectedIndex)
+            Assert.Equal("Bob kept bees.", Box(f1, "TextBoxNotes").Text)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PictureShowsInThePersonViewAndByAncestors()
+        Dim f1 = StartWithFamily()
+        Try
+            Using bmp As New Drawing.Bitmap(4, 4)
+                bmp.Save(FamilyFolder() & "links/Bob Smith id3.jpg", Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
+            f1.DoubleClickPerson(2)
+            f1.DoubleClickPerson(BOB)
+            Assert.NotNull(CType(Box(f1, "PictureBox1"), PictureBox).Image)
+            Click(f1, "btnAscendants")
+            Pump()
+            Dim fA = Application.OpenForms("fAscendants")
+            Assert.NotNull(CType(Member(fA, "PictureBox1"), PictureBox).Image)
+            Assert.Empty(Messages)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ByAncestorsRefocusesShowsNotesAndReturns()
+        Dim f1 = StartWithFamily()
+        Try
+            Click(f1, "btnAscendants")
+            Pump()
+            Dim fA = Application.OpenForms("fAscendants")
+            Dim sNotes As String = Nothing
+            OnForm("fNotes", Sub(f)
+                                 sNotes = Member(f, "TextBox1").Text
+                                 Click(f, "btnClose")
+                             End Sub)
+            Click(fA, "Lab20Notes")
+            Assert.Equal("Bob kept bees.", sNotes)
+            Click(fA, "Lab32")
+            Assert.Equal("Ann Jones - Children and Ancestors", fA.Text)
+            Click(fA, "Button1")
+            Pump()
+            Assert.Equal("2", Box(f1, "TextBoxID").Text)
+            Assert.Null(Application.OpenForms("fAscendants"))
+            Assert.Empty(Messages)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
 End Class
