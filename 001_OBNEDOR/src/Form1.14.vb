@@ -30,6 +30,7 @@ Partial Public Class Form1
             gbChanged = False
             gbSourceChanged = False
             DoubleClickPerson(iRow, 0)
+            lblHowMany.Text = gArrPerson.GetUpperBound(1) & " individuals, " & gArrMarriage.GetUpperBound(1) & " marriages"
         Catch ex As Exception
             MsgBox(Err.Description, , "OBNEDOR")
         End Try

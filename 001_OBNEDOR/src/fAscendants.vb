@@ -8,7 +8,7 @@ Public Class fAscendants
     ''' <summary>
     ''' Used only for DpiY when sizing the grids.
     ''' </summary>
-    Private dpi As System.Drawing.Graphics = Me.CreateGraphics
+    Private dpi As System.Drawing.Graphics
     '***************************************************************
     Private Sub ShowAscendantImage(ByVal fileToDisplay As String)
         ' The previous picture is disposed before the next is loaded.
@@ -628,6 +628,7 @@ Public Class fAscendants
         Me.Left = (workingRectangle.Width \ 2) - (Me.Width \ 2)
         ' The starting row is kept here for Reset.
         Button2.Tag = giFocalRow
+        dpi = Me.CreateGraphics
 
         seeAscendants(giFocalRow)
     End Sub
