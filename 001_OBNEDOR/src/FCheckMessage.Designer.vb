@@ -69,7 +69,7 @@ Partial Class FCheckMessage
         'ComboBox1
         '
         Me.ComboBox1.FormattingEnabled = True
-        Me.ComboBox1.Items.AddRange(New Object() {"Enjoy OBNEDOR"})
+        Me.ComboBox1.Items.AddRange(New Object() {"Enjoy OBNEDOR", "Check again tomorrow", "Check again next week", "Check again next month", "Check again in 3 months"})
         Me.ComboBox1.Location = New System.Drawing.Point(248, 228)
         Me.ComboBox1.Name = "ComboBox1"
         Me.ComboBox1.Size = New System.Drawing.Size(156, 21)

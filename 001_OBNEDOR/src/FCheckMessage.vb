@@ -7,6 +7,11 @@ Public Class FCheckMessage
         Me.Close()
     End Sub
 
+    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
+        ' message.cnf gets the date from which the message is checked again.
+        SaveLastMessage(ComboBox1.SelectedItem.ToString)
+    End Sub
+
     Private Sub LabelText_LinkClicked(sender As Object, e As LinkClickedEventArgs) Handles LabelText.LinkClicked
         Try
             ' The shell opens the detected link text. Any failure shows a message instead of
