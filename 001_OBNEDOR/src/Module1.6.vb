@@ -185,7 +185,7 @@ Partial Module Module1
                                 strToWrite = strToWrite & """" & iYearDOB & ""","
                             End If
                         Else
-                            strToWrite = strToWrite + ""","
+                            strToWrite = strToWrite & sBlankField & ","
                         End If
 
                         ' The death year is never hidden. A year above 1000 already makes bNotDead
@@ -193,7 +193,7 @@ Partial Module Module1
                         If iYearDOD > 1000 And iYearDOD < 2100 Then
                             strToWrite = strToWrite & """" & iYearDOD & ""","
                         Else
-                            strToWrite = strToWrite + ""","
+                            strToWrite = strToWrite & sBlankField & ","
                         End If
 
                         'Footnotes
@@ -203,7 +203,7 @@ Partial Module Module1
                             If gArrPerson(j, i) <> "#ERROR 448#" Then
                                 strToWrite = strToWrite + """" & StripQuotes(gArrPerson(j, i)) & ""","
                             Else
-                                strToWrite = strToWrite + ""","
+                                strToWrite = strToWrite & sBlankField & ","
                             End If
                         Next
 
@@ -212,7 +212,7 @@ Partial Module Module1
                         If gArrPerson(j, i) <> "#ERROR 448#" Then
                             strToWrite = strToWrite & """" & StripQuotes(gArrPerson(j, i)) & ""","
                         Else
-                            strToWrite = strToWrite & ""","
+                            strToWrite = strToWrite & sBlankField & ","
                         End If
 
                     End If
@@ -667,7 +667,7 @@ Partial Module Module1
                                 If gArrMarriage(j, i) <> "#ERROR 448#" Then
                                     strToWrite = strToWrite & """" & StripQuotes(gArrMarriage(j, i)) & ""","
                                 Else
-                                    strToWrite = strToWrite + ""","
+                                    strToWrite = strToWrite & sBlankField & ","
                                 End If
                             Next
 
