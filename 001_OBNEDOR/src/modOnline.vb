@@ -52,7 +52,7 @@ Module modOnline
     ''' </summary>
     Public Function IsLatestVersion() As String
         Try
-            Dim sLatest As String = Trim(AskWebSite("latestversion.txt"))
+            Dim sLatest As String = AskWebSite("latestversion.txt").Trim()
             If New Version(sLatest) > My.Application.Info.Version Then
                 Return "A newer version of OBNEDOR is available. To get it click here." & vbCrLf & _
                     "Latest version: " & sLatest & vbCrLf & "Your version: " & My.Application.Info.Version.ToString
@@ -70,7 +70,7 @@ Module modOnline
     Public Function IsMessage() As String
         Try
             Dim sMessage As String = AskWebSite("message.txt")
-            If Trim(sMessage) = "" Then Return "20110101"
+            If sMessage.Trim() = "" Then Return "20110101"
             Return sMessage
         Catch ex As Exception
             Return "Unable to check for messages: " & ex.Message
