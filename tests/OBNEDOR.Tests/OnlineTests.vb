@@ -212,6 +212,17 @@ Public Class OnlineTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ScreenSizeTellsTheSizeTheProgramIsMadeFor()
+        Dim f1 = StartForm1()
+        Try
+            Click(f1, "ScreenSizeToolStripMenuItem")
+            Assert.Equal("OBNEDOR is optimised for a screen size of 1366 x 768.", Messages.Last())
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
     Private Shared Function Person(ByVal sID As String, ByVal sFamily As String, ByVal sGiven As String, ByVal sBorn As String, ByVal sDied As String) As String
         Return "<person ID=""" & sID & """><FamilyName>" & sFamily & "</FamilyName><GivenNames>" & sGiven & "</GivenNames><Sex>U</Sex>" &
             "<PlaceOfBirth></PlaceOfBirth><DateOfBirth>" & sBorn & "</DateOfBirth><PlaceOfDeath></PlaceOfDeath><DateOfDeath>" & sDied & "</DateOfDeath>" &
