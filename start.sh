@@ -7,7 +7,7 @@ here="$(cd "$(dirname "$0")" && pwd)"
 bin="$here/001_OBNEDOR/src/bin/Debug/net48"
 [ -f "$bin/OBNEDOR.exe" ] || dotnet build "$here/001_OBNEDOR/src/OBNEDOR.vbproj" >/dev/null
 data="${XDG_CONFIG_HOME:-$HOME/.config}/OBNEDOR"
-mkdir -p "$data/families"
+mkdir -p "$data/families" "$data/upload"
 cp -rn "$bin/setup/." "$data/"
 export MONO_IOMAP=all
 case "${1:-obnedor}" in

@@ -8,7 +8,9 @@ Public Class StartTests
         Try
             Assert.Equal("Sample_Data", CStr(Global_("gsFamilyName")))
             Assert.True(File.Exists(CStr(Global_("gsFilePath")).Replace("\", "/") & "families/Sample_Data/people.xml"))
-            Assert.Empty(Messages.Where(Function(m) m.Contains("problem")))
+            Assert.StartsWith("0 individuals", CType(Member(f1, "lblHowMany"), Label).Text)
+            ' Only the first start's notices, no error box.
+            Assert.All(Messages, Sub(m) Assert.True(m.StartsWith("You're using the default colour scheme") OrElse m.Contains("Mark edits"), m))
         Finally
             CloseAll()
         End Try

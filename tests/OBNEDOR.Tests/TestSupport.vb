@@ -26,15 +26,17 @@ Public Module TestSupport
     End Property
 
     ''' <summary>
-    ''' A new, empty data folder for the program (XDG_CONFIG_HOME/OBNEDOR), with the files that the
-    ''' program reads and never writes copied in from its setup folder. Returns it with a trailing
+    ''' A new data folder for the program (XDG_CONFIG_HOME/OBNEDOR), laid as start.sh lays it: its
+    ''' families and upload folders, and what the program reads and never writes copied in from its
+    ''' setup folder. Returns it with a trailing
     ''' backslash, as gsFilePath holds it.
     ''' </summary>
     Public Function NewDataFolder() As String
         Dim sRoot As String = Path.Combine(Path.GetTempPath(), "obnedor-test-" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sRoot)
         Dim sData As String = Path.Combine(sRoot, "OBNEDOR")
-        Directory.CreateDirectory(sData)
+        Directory.CreateDirectory(Path.Combine(sData, "families"))
+        Directory.CreateDirectory(Path.Combine(sData, "upload"))
         Dim sSetup As String = Path.Combine(Path.GetDirectoryName(ProgramAssembly.Location), "setup")
         If Directory.Exists(sSetup) Then CopyMissing(sSetup, sData)
         Return sData & "\"
