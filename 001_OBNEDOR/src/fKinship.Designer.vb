@@ -22,27 +22,65 @@ Partial Class fKinship
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.ListBox1 = New System.Windows.Forms.ListBox()
+        Me.DataGridViewKin = New System.Windows.Forms.DataGridView()
+        Me.ColumnID = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.ColumnName = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.ColumnRelationship = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        CType(Me.DataGridViewKin, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'ListBox1
+        'DataGridViewKin
         '
-        Me.ListBox1.Location = New System.Drawing.Point(12, 12)
-        Me.ListBox1.Size = New System.Drawing.Size(376, 276)
-        Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.TabIndex = 0
+        Me.DataGridViewKin.AllowUserToAddRows = False
+        Me.DataGridViewKin.AllowUserToDeleteRows = False
+        Me.DataGridViewKin.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColumnID, Me.ColumnName, Me.ColumnRelationship})
+        Me.DataGridViewKin.Location = New System.Drawing.Point(12, 12)
+        Me.DataGridViewKin.MultiSelect = False
+        Me.DataGridViewKin.Name = "DataGridViewKin"
+        Me.DataGridViewKin.ReadOnly = True
+        Me.DataGridViewKin.RowHeadersWidth = 8
+        Me.DataGridViewKin.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
+        Me.DataGridViewKin.Size = New System.Drawing.Size(416, 376)
+        Me.DataGridViewKin.TabIndex = 0
+        '
+        'ColumnID
+        '
+        Me.ColumnID.HeaderText = "ID"
+        Me.ColumnID.Name = "ColumnID"
+        Me.ColumnID.ReadOnly = True
+        Me.ColumnID.Width = 40
+        '
+        'ColumnName
+        '
+        Me.ColumnName.HeaderText = "Name"
+        Me.ColumnName.Name = "ColumnName"
+        Me.ColumnName.ReadOnly = True
+        Me.ColumnName.Width = 200
+        '
+        'ColumnRelationship
+        '
+        Me.ColumnRelationship.HeaderText = "Relationship"
+        Me.ColumnRelationship.Name = "ColumnRelationship"
+        Me.ColumnRelationship.ReadOnly = True
+        Me.ColumnRelationship.Width = 150
         '
         'fKinship
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(400, 300)
-        Me.Controls.Add(Me.ListBox1)
+        Me.ClientSize = New System.Drawing.Size(440, 400)
+        Me.Controls.Add(Me.DataGridViewKin)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fKinship"
         Me.Text = "Kinship"
+        CType(Me.DataGridViewKin, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
-        Me.PerformLayout()
 
     End Sub
-    Friend WithEvents ListBox1 As System.Windows.Forms.ListBox
+    Friend WithEvents DataGridViewKin As System.Windows.Forms.DataGridView
+    Friend WithEvents ColumnID As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ColumnRelationship As System.Windows.Forms.DataGridViewTextBoxColumn
 End Class

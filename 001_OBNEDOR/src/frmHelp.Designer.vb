@@ -29,28 +29,30 @@ Partial Class frmHelp
         'Label1
         '
         Me.Label1.Location = New System.Drawing.Point(12, 12)
-        Me.Label1.Size = New System.Drawing.Size(376, 240)
-        Me.Label1.Text = ""
         Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(296, 50)
         Me.Label1.TabIndex = 0
+        Me.Label1.Text = "For help use Help > Online help, or the Help on finding button in the Find panel."
         '
         'btnClose
         '
-        Me.btnClose.Location = New System.Drawing.Point(313, 265)
+        Me.btnClose.Location = New System.Drawing.Point(233, 70)
+        Me.btnClose.Name = "btnClose"
         Me.btnClose.Size = New System.Drawing.Size(75, 23)
+        Me.btnClose.TabIndex = 1
         Me.btnClose.Text = "Close"
         Me.btnClose.UseVisualStyleBackColor = True
-        Me.btnClose.Name = "btnClose"
-        Me.btnClose.TabIndex = 1
         '
         'frmHelp
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(400, 300)
+        Me.CancelButton = Me.btnClose
+        Me.ClientSize = New System.Drawing.Size(320, 105)
         Me.Controls.Add(Me.btnClose)
         Me.Controls.Add(Me.Label1)
         Me.Name = "frmHelp"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Help"
         Me.ResumeLayout(False)
         Me.PerformLayout()
