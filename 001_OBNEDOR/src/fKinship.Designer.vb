@@ -26,6 +26,7 @@ Partial Class fKinship
         Me.ColumnID = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.ColumnName = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.ColumnRelationship = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.btnClose = New System.Windows.Forms.Button()
         CType(Me.DataGridViewKin, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -40,7 +41,7 @@ Partial Class fKinship
         Me.DataGridViewKin.ReadOnly = True
         Me.DataGridViewKin.RowHeadersWidth = 8
         Me.DataGridViewKin.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.DataGridViewKin.Size = New System.Drawing.Size(416, 376)
+        Me.DataGridViewKin.Size = New System.Drawing.Size(416, 346)
         Me.DataGridViewKin.TabIndex = 0
         '
         'ColumnID
@@ -64,11 +65,23 @@ Partial Class fKinship
         Me.ColumnRelationship.ReadOnly = True
         Me.ColumnRelationship.Width = 150
         '
+        'btnClose
+        '
+        Me.btnClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnClose.Location = New System.Drawing.Point(353, 366)
+        Me.btnClose.Name = "btnClose"
+        Me.btnClose.Size = New System.Drawing.Size(75, 23)
+        Me.btnClose.TabIndex = 1
+        Me.btnClose.Text = "Close"
+        Me.btnClose.UseVisualStyleBackColor = True
+        '
         'fKinship
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.btnClose
         Me.ClientSize = New System.Drawing.Size(440, 400)
+        Me.Controls.Add(Me.btnClose)
         Me.Controls.Add(Me.DataGridViewKin)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
@@ -83,4 +96,5 @@ Partial Class fKinship
     Friend WithEvents ColumnID As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents ColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents ColumnRelationship As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents btnClose As System.Windows.Forms.Button
 End Class
