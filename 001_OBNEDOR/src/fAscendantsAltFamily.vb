@@ -1,10 +1,10 @@
 Public Class fAscendantsAltFamily
     Dim MyImage As Bitmap
     ''' <summary>
-    ''' Created once when the form is built. PositionTheChildren reads only its DpiY, to scale the
+    ''' Created once when the form loads. PositionTheChildren reads only its DpiY, to scale the
     ''' children list for the screen resolution.
     ''' </summary>
-    Dim dpi As System.Drawing.Graphics = Me.CreateGraphics
+    Dim dpi As System.Drawing.Graphics
 
     Private Sub ShowAscendantImage(ByVal fileToDisplay As String)
 
@@ -695,7 +695,10 @@ Public Class fAscendantsAltFamily
         Me.Left = rBorder.Width \ 2 - Me.Width \ 2
         ' This is the starting row that Reset returns to.
         Button2.Tag = giFocalRow 'never change this value
+        dpi = Me.CreateGraphics
         SeeAscendants(giFocalRow)
+        ' Under Mono the focal box's yellow backdrop (Label1) is otherwise drawn over the match label.
+        Lab20a.BringToFront()
     End Sub
 
     Private Sub Lab20spouse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Lab20spouse.Click
