@@ -11,8 +11,7 @@ Public Class fAscendantsAltFamily
         'Displays a picture if one exists
         Dim folderToDraw As String
 
-        ' A Bitmap loaded from a file keeps that file open until it is disposed, so the previous
-        ' picture is released before the next one loads.
+        ' The previous picture is released before the next one loads.
         If MyImage IsNot Nothing Then MyImage.Dispose() 'To help with recovering cases with large pictures and slower PCs?
 
         ' gsFamilyPath must end with a backslash, because "links\" is appended directly.
@@ -21,7 +20,9 @@ Public Class fAscendantsAltFamily
         If My.Computer.FileSystem.FileExists(folderToDraw & fileToDisplay) Then
             ' Zoom keeps the picture's aspect ratio inside the box.
             PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-            MyImage = New Bitmap(folderToDraw & fileToDisplay)
+            Using stream As System.IO.Stream = System.IO.File.OpenRead(folderToDraw & fileToDisplay)
+                MyImage = Drawing.Image.FromStream(stream)
+            End Using
             PictureBox1.Image = MyImage
         Else
             PictureBox1.Image = Nothing
