@@ -1,18 +1,17 @@
 Public Class fAscendantsAltFamily
     Dim MyImage As Bitmap
     ''' <summary>
-    ''' Created once when the form is built. PositionTheChildren reads only its DpiY, to scale the
+    ''' Created once when the form loads. PositionTheChildren reads only its DpiY, to scale the
     ''' children list for the screen resolution.
     ''' </summary>
-    Dim dpi As System.Drawing.Graphics = Me.CreateGraphics
+    Dim dpi As System.Drawing.Graphics
 
     Private Sub ShowAscendantImage(ByVal fileToDisplay As String)
 
         'Displays a picture if one exists
         Dim folderToDraw As String
 
-        ' A Bitmap loaded from a file keeps that file open until it is disposed, so the previous
-        ' picture is released before the next one loads.
+        ' The previous picture is released before the next one loads.
         If MyImage IsNot Nothing Then MyImage.Dispose() 'To help with recovering cases with large pictures and slower PCs?
 
         ' gsFamilyPath must end with a backslash, because "links\" is appended directly.
@@ -21,7 +20,9 @@ Public Class fAscendantsAltFamily
         If My.Computer.FileSystem.FileExists(folderToDraw & fileToDisplay) Then
             ' Zoom keeps the picture's aspect ratio inside the box.
             PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-            MyImage = New Bitmap(folderToDraw & fileToDisplay)
+            Using stream As System.IO.Stream = System.IO.File.OpenRead(folderToDraw & fileToDisplay)
+                MyImage = Drawing.Image.FromStream(stream)
+            End Using
             PictureBox1.Image = MyImage
         Else
             PictureBox1.Image = Nothing
@@ -695,7 +696,10 @@ Public Class fAscendantsAltFamily
         Me.Left = rBorder.Width \ 2 - Me.Width \ 2
         ' This is the starting row that Reset returns to.
         Button2.Tag = giFocalRow 'never change this value
+        dpi = Me.CreateGraphics
         SeeAscendants(giFocalRow)
+        ' Under Mono the focal box's yellow backdrop (Label1) is otherwise drawn over the match label.
+        Lab20a.BringToFront()
     End Sub
 
     Private Sub Lab20spouse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Lab20spouse.Click
