@@ -22,29 +22,108 @@ Partial Class fImportXYX
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.TextBoxFile = New System.Windows.Forms.TextBox()
+        Me.btnBrowse = New System.Windows.Forms.Button()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.TextBoxName = New System.Windows.Forms.TextBox()
         Me.btnImport = New System.Windows.Forms.Button()
+        Me.btnCancel = New System.Windows.Forms.Button()
+        Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(12, 9)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(124, 13)
+        Me.Label1.TabIndex = 0
+        Me.Label1.Text = "XYXchange file to import"
+        '
+        'TextBoxFile
+        '
+        Me.TextBoxFile.Location = New System.Drawing.Point(12, 25)
+        Me.TextBoxFile.Name = "TextBoxFile"
+        Me.TextBoxFile.Size = New System.Drawing.Size(295, 20)
+        Me.TextBoxFile.TabIndex = 1
+        '
+        'btnBrowse
+        '
+        Me.btnBrowse.Location = New System.Drawing.Point(313, 23)
+        Me.btnBrowse.Name = "btnBrowse"
+        Me.btnBrowse.Size = New System.Drawing.Size(75, 23)
+        Me.btnBrowse.TabIndex = 2
+        Me.btnBrowse.Text = "Browse..."
+        Me.btnBrowse.UseVisualStyleBackColor = True
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(12, 57)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(157, 13)
+        Me.Label2.TabIndex = 3
+        Me.Label2.Text = "Family name for the imported file"
+        '
+        'TextBoxName
+        '
+        Me.TextBoxName.Location = New System.Drawing.Point(12, 73)
+        Me.TextBoxName.Name = "TextBoxName"
+        Me.TextBoxName.Size = New System.Drawing.Size(295, 20)
+        Me.TextBoxName.TabIndex = 4
         '
         'btnImport
         '
-        Me.btnImport.Location = New System.Drawing.Point(12, 80)
+        Me.btnImport.Location = New System.Drawing.Point(232, 107)
+        Me.btnImport.Name = "btnImport"
         Me.btnImport.Size = New System.Drawing.Size(75, 23)
+        Me.btnImport.TabIndex = 5
         Me.btnImport.Text = "Import"
         Me.btnImport.UseVisualStyleBackColor = True
-        Me.btnImport.Name = "btnImport"
-        Me.btnImport.TabIndex = 0
+        '
+        'btnCancel
+        '
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancel.Location = New System.Drawing.Point(313, 107)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(75, 23)
+        Me.btnCancel.TabIndex = 6
+        Me.btnCancel.Text = "Cancel"
+        Me.btnCancel.UseVisualStyleBackColor = True
+        '
+        'OpenFileDialog1
+        '
+        Me.OpenFileDialog1.Filter = "XYXchange files (*.xyx)|*.xyx|All files (*.*)|*.*"
         '
         'fImportXYX
         '
+        Me.AcceptButton = Me.btnImport
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(400, 120)
+        Me.CancelButton = Me.btnCancel
+        Me.ClientSize = New System.Drawing.Size(400, 142)
+        Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnImport)
+        Me.Controls.Add(Me.TextBoxName)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.btnBrowse)
+        Me.Controls.Add(Me.TextBoxFile)
+        Me.Controls.Add(Me.Label1)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fImportXYX"
         Me.Text = "Import XYXchange"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxFile As System.Windows.Forms.TextBox
+    Friend WithEvents btnBrowse As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxName As System.Windows.Forms.TextBox
     Friend WithEvents btnImport As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
 End Class
