@@ -253,7 +253,7 @@ Partial Public Class Form1
             If Directory.Exists(gsFamilyPath & "my_files") = False Then
                 Directory.CreateDirectory((gsFamilyPath & "my_files"))
             End If
-            If CheckBeforeExport(sName & ".xyx") Then
+            If CheckBeforeExport(sName & "_zipped.xyx") Then
                 Cursor = Cursors.WaitCursor
                 ' The lock is removed for the zip and recreated afterwards whether or not the zip
                 ' succeeded.
