@@ -326,7 +326,7 @@ Partial Module Module1
     End Function
     ''' <summary>
     ''' Writes a GEDCOM 5.5 file: the header, one INDI per person, one FAM per marriage, one SOUR
-    ''' per source, then TRLR. str only forms part of the file name.
+    ''' per source, then TRLR, to my_files\<str>.ged of the family, where CheckBeforeExport looks.
     ''' </summary>
     Public Sub ExportGedcom(str As String)
         Dim iPerson As Integer
@@ -347,7 +347,7 @@ Partial Module Module1
             End If
 
             ' Encoding.Unicode writes UTF-16, which matches the "1 CHAR UNICODE" header line.
-            Dim writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(gsFilePath & "data\" & "testa" & (str) & ".txt", False, Encoding.Unicode)
+            Dim writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(gsFamilyPath & "my_files\" & (str) & ".ged", False, Encoding.Unicode)
             writer.WriteLine("0 HEAD")
             writer.WriteLine("1 SOUR XY family Tree")
             writer.WriteLine("1 DATE " & Format(Now, "yyyy MMM dd"))
