@@ -284,9 +284,8 @@ Partial Public Class Form1
             giFocalRow = -1
 
             LoadFamilyNames()
-            ' The display text uses a space, while the folder name and gsFamilyName use an
-            ' underscore.
-            ToolStripCboNames.Text = "Sample Data"
+            ' The picker lists folder names, so it takes Sample_Data; the label shows a space.
+            ToolStripCboNames.Text = "Sample_Data"
             lblLive.Text = "Sample Data"
             StartFromScratch()
             My.Application.DoEvents()
