@@ -136,6 +136,9 @@ Public Class FamilyDataTests
             Assert.Equal("Sample_Data", CStr(Global_("gsFamilyName")))
             Assert.Equal(FamilyFile("Sample_Data", ""), CStr(Global_("gsFamilyPath")))
             Assert.Equal({"Sample_Data"}, Picker(f1).Items.Cast(Of String).ToArray())
+            ' Opened through the picker as at start: the label names it in Sample Data's colour.
+            Assert.Equal("Sample Data", CType(Member(f1, "lblLive"), Label).Text)
+            Assert.Equal(Drawing.Color.LightGreen, CType(Member(f1, "lblLive"), Label).BackColor)
         Finally
             CloseAll()
         End Try
@@ -228,6 +231,7 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
+            Answer("OK", "No")
             Click(f1, "ToolStripMenuItemExportCSV")
             Pump(200)
             Dim aPeople = File.ReadAllLines(FamilyFile("Smith", "my_files\person.csv"))
@@ -236,6 +240,7 @@ Public Class FamilyDataTests
             Dim aMarriages = File.ReadAllLines(FamilyFile("Smith", "my_files\marriage.csv"))
             Assert.Contains(aMarriages, Function(s) s.StartsWith("""1"",""1"",""2"","))
             Assert.True(File.Exists(FamilyFile("Smith", "my_files\association.csv")))
+            Assert.Contains(Messages, Function(m) m.StartsWith("Would you like to view the main file"))
         Finally
             CloseAll()
         End Try
