@@ -326,7 +326,8 @@ Partial Module Module1
     End Function
     ''' <summary>
     ''' Writes a GEDCOM 5.5 file: the header, one INDI per person, one FAM per marriage, one SOUR
-    ''' per source, then TRLR, to my_files\<str>.ged of the family, where CheckBeforeExport looks.
+    ''' per source, then TRLR. The file is str.ged in the family's my_files folder, where
+    ''' CheckBeforeExport looks.
     ''' </summary>
     Public Sub ExportGedcom(str As String)
         Dim iPerson As Integer
