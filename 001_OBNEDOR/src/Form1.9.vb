@@ -574,8 +574,8 @@ Partial Public Class Form1
         ' Only typing in the box marks the link as changed; text set by code is ignored.
         If TextBoxLinkPersonSource.Focused = False Then Exit Sub
 
-        ' The stamp is always written to row 1 of gArrLinkPersonSource.
-        gArrLinkPersonSource(3, 1) = Format(Now, "yyyy-MM-dd HH:mm:ss") & " by: " & gsMarkBy
+        ' The stamp is written to the link row being edited.
+        gArrLinkPersonSource(3, GetInteger(TextBoxLinkPersonSourceRow.Text)) = Format(Now, "yyyy-MM-dd HH:mm:ss") & " by: " & gsMarkBy
         GoLiveSource()
 
     End Sub

@@ -25,13 +25,23 @@ Partial Class fAddSourceDialog
         Me.Button1 = New System.Windows.Forms.Button()
         Me.Button2 = New System.Windows.Forms.Button()
         Me.Button3 = New System.Windows.Forms.Button()
+        Me.Label1 = New System.Windows.Forms.Label()
         Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.Location = New System.Drawing.Point(12, 12)
+        Me.Label1.Size = New System.Drawing.Size(276, 56)
+        Me.Label1.Text = "Link a file on your PC or a web address to this person as a source, or choose this person's default picture."
+        Me.Label1.Name = "Label1"
+        Me.Label1.TabIndex = 3
         '
         'Button1
         '
         Me.Button1.Location = New System.Drawing.Point(12, 80)
         Me.Button1.Size = New System.Drawing.Size(90, 23)
         Me.Button1.Text = "File or URL"
+        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.Yes
         Me.Button1.UseVisualStyleBackColor = True
         Me.Button1.Name = "Button1"
         Me.Button1.TabIndex = 0
@@ -41,6 +51,7 @@ Partial Class fAddSourceDialog
         Me.Button2.Location = New System.Drawing.Point(108, 80)
         Me.Button2.Size = New System.Drawing.Size(90, 23)
         Me.Button2.Text = "Default picture"
+        Me.Button2.DialogResult = System.Windows.Forms.DialogResult.No
         Me.Button2.UseVisualStyleBackColor = True
         Me.Button2.Name = "Button2"
         Me.Button2.TabIndex = 1
@@ -50,6 +61,7 @@ Partial Class fAddSourceDialog
         Me.Button3.Location = New System.Drawing.Point(204, 80)
         Me.Button3.Size = New System.Drawing.Size(84, 23)
         Me.Button3.Text = "Cancel"
+        Me.Button3.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Button3.UseVisualStyleBackColor = True
         Me.Button3.Name = "Button3"
         Me.Button3.TabIndex = 2
@@ -58,11 +70,18 @@ Partial Class fAddSourceDialog
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AcceptButton = Me.Button1
+        Me.CancelButton = Me.Button3
         Me.ClientSize = New System.Drawing.Size(300, 120)
+        Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.Button3)
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Button1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fAddSourceDialog"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "Add Source"
         Me.ResumeLayout(False)
         Me.PerformLayout()
@@ -71,4 +90,5 @@ Partial Class fAddSourceDialog
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
 End Class

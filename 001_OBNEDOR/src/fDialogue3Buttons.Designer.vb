@@ -34,7 +34,7 @@ Partial Class fDialogue3Buttons
         'Button1
         '
         Me.Button1.Location = New System.Drawing.Point(12, 12)
-        Me.Button1.Size = New System.Drawing.Size(75, 23)
+        Me.Button1.Size = New System.Drawing.Size(100, 23)
         Me.Button1.Text = "Button1"
         Me.Button1.UseVisualStyleBackColor = True
         Me.Button1.Name = "Button1"
@@ -42,8 +42,8 @@ Partial Class fDialogue3Buttons
         '
         'Label1
         '
-        Me.Label1.Location = New System.Drawing.Point(100, 17)
-        Me.Label1.Size = New System.Drawing.Size(280, 13)
+        Me.Label1.Location = New System.Drawing.Point(124, 17)
+        Me.Label1.Size = New System.Drawing.Size(264, 13)
         Me.Label1.Text = ""
         Me.Label1.Name = "Label1"
         Me.Label1.TabIndex = 1
@@ -51,7 +51,7 @@ Partial Class fDialogue3Buttons
         'Button2
         '
         Me.Button2.Location = New System.Drawing.Point(12, 50)
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
+        Me.Button2.Size = New System.Drawing.Size(100, 23)
         Me.Button2.Text = "Button2"
         Me.Button2.UseVisualStyleBackColor = True
         Me.Button2.Name = "Button2"
@@ -59,23 +59,23 @@ Partial Class fDialogue3Buttons
         '
         'Label2
         '
-        Me.Label2.Location = New System.Drawing.Point(100, 55)
-        Me.Label2.Size = New System.Drawing.Size(280, 13)
+        Me.Label2.Location = New System.Drawing.Point(124, 55)
+        Me.Label2.Size = New System.Drawing.Size(264, 13)
         Me.Label2.Text = ""
         Me.Label2.Name = "Label2"
         Me.Label2.TabIndex = 3
         '
         'TextBox2
         '
-        Me.TextBox2.Location = New System.Drawing.Point(100, 52)
-        Me.TextBox2.Size = New System.Drawing.Size(280, 20)
+        Me.TextBox2.Location = New System.Drawing.Point(124, 52)
+        Me.TextBox2.Size = New System.Drawing.Size(264, 20)
         Me.TextBox2.Name = "TextBox2"
         Me.TextBox2.TabIndex = 4
         '
         'Button3
         '
         Me.Button3.Location = New System.Drawing.Point(12, 88)
-        Me.Button3.Size = New System.Drawing.Size(75, 23)
+        Me.Button3.Size = New System.Drawing.Size(100, 23)
         Me.Button3.Text = "Button3"
         Me.Button3.UseVisualStyleBackColor = True
         Me.Button3.Name = "Button3"
@@ -83,8 +83,8 @@ Partial Class fDialogue3Buttons
         '
         'Label3
         '
-        Me.Label3.Location = New System.Drawing.Point(100, 93)
-        Me.Label3.Size = New System.Drawing.Size(280, 13)
+        Me.Label3.Location = New System.Drawing.Point(124, 93)
+        Me.Label3.Size = New System.Drawing.Size(264, 13)
         Me.Label3.Text = ""
         Me.Label3.Name = "Label3"
         Me.Label3.TabIndex = 6
@@ -93,7 +93,8 @@ Partial Class fDialogue3Buttons
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(400, 150)
+        Me.CancelButton = Me.Button3
+        Me.ClientSize = New System.Drawing.Size(400, 125)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.Button3)
         Me.Controls.Add(Me.TextBox2)
@@ -101,7 +102,11 @@ Partial Class fDialogue3Buttons
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.Button1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fDialogue3Buttons"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "Media"
         Me.ResumeLayout(False)
         Me.PerformLayout()
