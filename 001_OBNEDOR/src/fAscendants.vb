@@ -8,11 +8,10 @@ Public Class fAscendants
     ''' <summary>
     ''' Used only for DpiY when sizing the grids.
     ''' </summary>
-    Private dpi As System.Drawing.Graphics = Me.CreateGraphics
+    Private dpi As System.Drawing.Graphics
     '***************************************************************
     Private Sub ShowAscendantImage(ByVal fileToDisplay As String)
-        ' A Bitmap built from a path keeps the file open until it is disposed, so the previous one
-        ' is released first.
+        ' The previous picture is disposed before the next is loaded.
         If MyImage Is Nothing Then
         Else
             MyImage.Dispose()
@@ -25,7 +24,9 @@ Public Class fAscendants
         If My.Computer.FileSystem.FileExists(myPath & fileToDisplay) Then
 
             PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
-            MyImage = New Bitmap(myPath & fileToDisplay)
+            Using stream As System.IO.Stream = System.IO.File.OpenRead(myPath & fileToDisplay)
+                MyImage = Drawing.Image.FromStream(stream)
+            End Using
             PictureBox1.Image = MyImage
         Else
             ' A Nothing image is what makes seeAscendants try the next file extension.
@@ -627,6 +628,7 @@ Public Class fAscendants
         Me.Left = (workingRectangle.Width \ 2) - (Me.Width \ 2)
         ' The starting row is kept here for Reset.
         Button2.Tag = giFocalRow
+        dpi = Me.CreateGraphics
 
         seeAscendants(giFocalRow)
     End Sub
