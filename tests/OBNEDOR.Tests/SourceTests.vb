@@ -1,0 +1,296 @@
+Imports System.Linq
+
+''' <summary>
+''' The Sources tab and the pictures: Add Source (file, web address, default picture), save, cancel,
+''' remove and reorder of source links, See File, See Others Linked, and the pictures and source files
+''' window (frmOpenFile).
+''' </summary>
+Public Class SourceTests
+
+    Private Shared ReadOnly sOpened As String = Path.Combine(Path.GetTempPath(), "obnedor-source-tests-opened.txt")
+
+    ''' <summary>
+    ''' Sample_Data with Ann Smith id1 and Bob Smith id2, the given sources (ID, path, text) and links
+    ''' (person ID, source ID, comment), a small picture links\a.jpg and one outside the family,
+    ''' started with Ann in the person view and the Sources tab shown.
+    ''' </summary>
+    Private Function StartWithFamily(Optional ByVal sSources As String = "", Optional ByVal sLinks As String = "") As OBNEDOR.Form1
+        sData = NewDataFolder().Replace("\", "/")
+        Dim sFamily As String = sData & "families/Sample_Data/"
+        Directory.CreateDirectory(sFamily & "links")
+        File.WriteAllText(sFamily & "people.xml", "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?>" & vbLf & "<people>" & vbLf &
+            Person(1, "Ann") & Person(2, "Bob") & "</people>" & vbLf)
+        File.WriteAllText(sFamily & "sources.xml", "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?>" & vbLf & "<sources>" & vbLf & sSources & "</sources>" & vbLf)
+        File.WriteAllText(sFamily & "linkpeoplesources.xml", "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?>" & vbLf & "<links>" & vbLf & sLinks & "</links>" & vbLf)
+        Using bmp As New System.Drawing.Bitmap(4, 4)
+            bmp.Save(sFamily & "links/a.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+            bmp.Save(OutsidePicture(), System.Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim f1 = StartForm1(False)
+        CallMethod(f1, "DoubleClickPerson", 1, 0)
+        CType(Member(f1, "TabControl1"), TabControl).SelectedTab = CType(Member(f1, "btnAddSource"), Button).Parent
+        Pump(100)
+        Return f1
+    End Function
+
+    Private sData As String
+
+    Private Function OutsidePicture() As String
+        Return sData & "b.jpg"
+    End Function
+
+    Private Function Person(ByVal iID As Integer, ByVal sGiven As String) As String
+        Return "<person ID=""" & iID & """>" & vbLf & "<FamilyName>Smith</FamilyName>" & vbLf & "<GivenNames>" & sGiven & "</GivenNames>" & vbLf &
+            "<Sex>U</Sex><PlaceOfBirth></PlaceOfBirth><DateOfBirth></DateOfBirth><PlaceOfDeath></PlaceOfDeath><DateOfDeath></DateOfDeath>" &
+            "<IDofFather></IDofFather><IDofMother></IDofMother><Notes></Notes><UUID>u" & iID & "</UUID><LastModified></LastModified>" &
+            "<DisplayOptions><LevelOfHide></LevelOfHide><BriefNote></BriefNote><PrivateNotes></PrivateNotes></DisplayOptions><CustomFields></CustomFields>" & vbLf &
+            "</person>" & vbLf
+    End Function
+
+    Private Function Source(ByVal iID As Integer, ByVal sPath As String, ByVal sText As String) As String
+        Return "<source ID=""" & iID & """>" & vbLf & "<SourcePath>" & sPath & "</SourcePath>" & vbLf & "<Text>" & sText & "</Text>" & vbLf &
+            "<LastModified>2020-01-01 00:00:00 by: x</LastModified>" & vbLf & "</source>" & vbLf
+    End Function
+
+    Private Function Link(ByVal iPerson As Integer, ByVal iSource As Integer, ByVal sComment As String) As String
+        Return "<link>" & vbLf & "<PersonID>" & iPerson & "</PersonID>" & vbLf & "<SourceID>" & iSource & "</SourceID>" & vbLf &
+            "<Comment>" & sComment & "</Comment>" & vbLf & "<LastModified>2020-01-01 00:00:00 by: x</LastModified>" & vbLf & "</link>" & vbLf
+    End Function
+
+    Private Function FamilyFile(ByVal sName As String) As String
+        Return File.ReadAllText(CStr(Global_("gsFamilyPath")).Replace("\", "/") & sName)
+    End Function
+
+    Private Function SourceGrid(ByVal f1 As OBNEDOR.Form1) As DataGridView
+        Return CType(Member(f1, "DataGridViewSource"), DataGridView)
+    End Function
+
+    ''' <summary>Answers Mono's Open file dialog, which has no Name: types the path in its file name box and clicks Open.</summary>
+    Private Sub OnOpenFileDialog(ByVal sFile As String)
+        OnForm("", Sub(f)
+                       Dim aAll = AllControls(f)
+                       aAll.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+                       aAll.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                   End Sub)
+    End Sub
+
+    Private Function AllControls(ByVal c As Control) As List(Of Control)
+        Dim a As New List(Of Control)
+        For Each child As Control In c.Controls
+            a.Add(child)
+            a.AddRange(AllControls(child))
+        Next
+        Return a
+    End Function
+
+    ''' <summary>Puts an xdg-open first on PATH that writes what it was asked to open to sOpened.</summary>
+    Private Sub RecordOpenedFiles()
+        Dim sBin As String = Path.Combine(Path.GetTempPath(), "obnedor-source-tests-bin")
+        Directory.CreateDirectory(sBin)
+        File.WriteAllText(Path.Combine(sBin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & sOpened & """" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(sBin, "xdg-open")).WaitForExit()
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(sBin) Then
+            Environment.SetEnvironmentVariable("PATH", sBin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        End If
+        File.WriteAllText(sOpened, "")
+    End Sub
+
+    Private Function Opened() As String
+        Dim dEnd As Date = Now.AddSeconds(5)
+        Do While File.ReadAllText(sOpened) = "" And Now < dEnd
+            Pump(100)
+        Loop
+        Return File.ReadAllText(sOpened).Trim()
+    End Function
+
+    <Fact>
+    Public Sub AddSourceCopiesAFileIntoLinksAndLinksItToThePerson()
+        Dim f1 = StartWithFamily()
+        Try
+            OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
+            OnForm("fDialogue3Buttons", Sub(f) Click(f, "Button1"))
+            OnOpenFileDialog(OutsidePicture())
+            Click(f1, "btnAddSource")
+            Pump(200)
+            Answer("Yes")
+            Click(Application.OpenForms("fAddSource"), "btnSave")
+            Pump(200)
+            Assert.Contains("<SourcePath>links\b.jpg</SourcePath>", FamilyFile("sources.xml"))
+            Assert.Contains("<PersonID>1</PersonID>" & vbLf & "<SourceID>1</SourceID>", FamilyFile("linkpeoplesources.xml").Replace(vbCrLf, vbLf))
+            Assert.True(File.Exists(CStr(Global_("gsFamilyPath")).Replace("\", "/") & "links/b.jpg"))
+            Assert.Equal("links\b.jpg", CStr(SourceGrid(f1).Rows(0).Cells(1).Value))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AddSourceLinksAWebAddress()
+        Dim f1 = StartWithFamily()
+        Try
+            OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
+            OnForm("fDialogue3Buttons", Sub(f)
+                                            CType(Member(f, "TextBox2"), TextBox).Text = "https://example.org/census"
+                                            Click(f, "Button2")
+                                        End Sub)
+            Click(f1, "btnAddSource")
+            Pump(200)
+            Click(Application.OpenForms("fAddSource"), "btnSave")
+            Pump(200)
+            Assert.Contains("<SourcePath>https://example.org/census</SourcePath>", FamilyFile("sources.xml"))
+            Assert.Equal("https://example.org/census", CStr(SourceGrid(f1).Rows(0).Cells(1).Value))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DefaultPictureIsShownAndRemoved()
+        Dim f1 = StartWithFamily()
+        Try
+            OnOpenFileDialog(OutsidePicture())
+            CType(Member(f1, "lblNoPicture"), Label).GetType().GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Member(f1, "lblNoPicture"), New Object() {EventArgs.Empty})
+            Pump(200)
+            Click(Application.OpenForms("fAddSource"), "btnSaveAsID")
+            Pump(200)
+            Dim sPicture As String = CStr(Global_("gsFamilyPath")).Replace("\", "/") & "links/Ann Smith id1.jpg"
+            Assert.True(File.Exists(sPicture))
+            Dim pb = CType(Member(f1, "PictureBox1"), PictureBox)
+            Assert.NotNull(pb.Image)
+            Answer("OK")
+            Click(f1, "ToolStripMenuItem3")
+            Assert.Null(pb.Image)
+            Assert.False(File.Exists(sPicture))
+            Assert.True(File.Exists(sPicture & ".jpg"))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveAndCancelChangesOfASourceLink()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter") & Source(2, "https://example.org/x", "a page"),
+                                 Link(2, 2, "Bob's page") & Link(1, 1, "Ann's letter"))
+        Try
+            Dim tbCaption = CType(Member(f1, "TextBoxSourceCaption"), TextBox)
+            Dim tbLink = CType(Member(f1, "TextBoxLinkPersonSource"), TextBox)
+            Assert.Equal("a letter", tbCaption.Text)
+            tbCaption.Focus()
+            tbCaption.Text = "a letter home"
+            Click(f1, "btnUndoSource")
+            Assert.Equal("a letter", tbCaption.Text)
+            Assert.False(CBool(Global_("gbSourceChanged")))
+            tbLink.Enabled = True
+            tbLink.Focus()
+            tbLink.Text = "Ann wrote it"
+            tbCaption.Focus()
+            tbCaption.Text = "a letter home"
+            Click(f1, "btnSaveSource")
+            Assert.Contains("<Text>a letter home</Text>", FamilyFile("sources.xml"))
+            Dim sLinks As String = FamilyFile("linkpeoplesources.xml").Replace(vbCrLf, vbLf)
+            Assert.Contains("<Comment>Ann wrote it</Comment>", sLinks)
+            Assert.Contains("<Comment>Bob's page</Comment>" & vbLf & "<LastModified>2020-01-01 00:00:00 by: x</LastModified>", sLinks)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RemoveUnlinksTheSource()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter"), Link(1, 1, "Ann's letter"))
+        Try
+            Assert.Equal(1, SourceGrid(f1).RowCount)
+            OnForm("fDialogue3Buttons", Sub(f) Click(f, "Button1"))
+            Click(f1, "btnDeleteSource")
+            Assert.DoesNotContain("links\a.jpg", FamilyFile("sources.xml"))
+            Assert.DoesNotContain("<PersonID>1</PersonID>", FamilyFile("linkpeoplesources.xml"))
+            Assert.Equal(0, SourceGrid(f1).RowCount)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MoveDownAndUpReordersTheLinks()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter") & Source(2, "https://example.org/x", "a page"),
+                                 Link(1, 1, "first") & Link(1, 2, "second"))
+        Try
+            Click(f1, "ToolStripMenuItem5")
+            Dim sLinks As String = FamilyFile("linkpeoplesources.xml")
+            Assert.True(sLinks.IndexOf("second") < sLinks.IndexOf("first"))
+            Assert.Equal("https://example.org/x", CStr(SourceGrid(f1).Rows(0).Cells(1).Value))
+            Click(f1, "ToolStripMenuItem4")
+            sLinks = FamilyFile("linkpeoplesources.xml")
+            Assert.True(sLinks.IndexOf("first") < sLinks.IndexOf("second"))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SeeOthersLinkedListsEveryoneLinkedToTheSource()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter"), Link(1, 1, "Ann's") & Link(2, 1, "Bob's"))
+        Try
+            Dim btn = CType(Member(f1, "btnSeeOthersLinkedToSource"), Button)
+            Assert.Equal("See all 2 linked", btn.Text)
+            Click(f1, "btnSeeOthersLinkedToSource")
+            Pump(100)
+            Dim grid = CType(Member(Application.OpenForms("fclsChildFind"), "DataGridViewFound"), DataGridView)
+            Assert.Equal(2, grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SeeFileOpensTheFileWithTheSystemHandler()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter"), Link(1, 1, "Ann's letter"))
+        Try
+            RecordOpenedFiles()
+            Click(f1, "btnSeeFile")
+            Assert.EndsWith("links\a.jpg", Opened())
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SeePicturesListsShowsAndOpensTheLinksFiles()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter"), Link(1, 1, "Ann's letter"))
+        Try
+            Click(f1, "ToolStripMenuItemSeePictureFiles")
+            Pump(200)
+            Dim fo = Application.OpenForms("frmOpenFile")
+            Dim lb = CType(Member(fo, "ListBox1"), ListBox)
+            Assert.Equal(1, lb.Items.Count)
+            Assert.NotNull(CType(Member(fo, "PictureBox1"), PictureBox).Image)
+            Assert.Equal("a letter", CType(Member(fo, "TextBox1"), TextBox).Text)
+            RecordOpenedFiles()
+            CallMethod(fo, "ListBox1_DoubleClick", lb, EventArgs.Empty)
+            Assert.EndsWith("a.jpg", Opened())
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FindInASourceListsTheSourcesWhoseNotesMatch()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter") & Source(2, "https://example.org/x", "a page"),
+                                 Link(1, 1, "Ann's letter") & Link(1, 2, "Ann's page"))
+        Try
+            CType(Member(f1, "TextBoxFindSource"), TextBox).Text = "letter"
+            Click(f1, "btnFindSource")
+            Pump(200)
+            Dim fo = Application.OpenForms("frmOpenFile")
+            Dim lb = CType(Member(fo, "ListBox1"), ListBox)
+            Assert.Equal(New String() {"links\a.jpg"}, lb.Items.Cast(Of String).ToArray())
+            Assert.NotNull(CType(Member(fo, "PictureBox1"), PictureBox).Image)
+            RecordOpenedFiles()
+            CallMethod(fo, "ListBox1_DoubleClick", lb, EventArgs.Empty)
+            Assert.StartsWith(CStr(Global_("gsFamilyPath")), Opened())
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+End Class
