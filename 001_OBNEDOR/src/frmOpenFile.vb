@@ -61,7 +61,7 @@ Public Class frmOpenFile
 
     Private Sub ListBox1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
         Dim sPath As String
-        If Microsoft.VisualBasic.Left(Me.ListBox1.SelectedItem.ToString, 6) = "links/" Then
+        If Microsoft.VisualBasic.Left(Me.ListBox1.SelectedItem.ToString, 6) = "links\" Then
             sPath = gsFamilyPath & Me.ListBox1.SelectedItem.ToString
         Else
             sPath = Me.ListBox1.SelectedItem.ToString
