@@ -81,7 +81,7 @@ Partial Class fAddSourceDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "fAddSourceDialog"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Add Source"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -106,7 +106,7 @@ Partial Class fDialogue3Buttons
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "fDialogue3Buttons"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Media"
         Me.ResumeLayout(False)
         Me.PerformLayout()
