@@ -37,7 +37,7 @@ Public Module TestSupport
         Dim sData As String = Path.Combine(sRoot, "OBNEDOR")
         Directory.CreateDirectory(Path.Combine(sData, "families"))
         Directory.CreateDirectory(Path.Combine(sData, "upload"))
-        Dim sSetup As String = Path.Combine(Path.GetDirectoryName(ProgramAssembly.Location), "setup")
+        Dim sSetup As String = Path.Combine(Path.GetDirectoryName(New Uri(ProgramAssembly.CodeBase).LocalPath), "setup")
         If Directory.Exists(sSetup) Then CopyMissing(sSetup, sData)
         Return sData & "\"
     End Function
