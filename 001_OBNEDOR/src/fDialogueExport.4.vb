@@ -392,11 +392,16 @@ Partial Public Class fDialogueExport
                 If Not My.Computer.FileSystem.FileExists(st) Then
                     MsgBox("Your template file, grid8_left.htm, is missing. XY might have a problem.")
                 End If
-                If InStr(FindAssociatedApplication(st), "xplore") Then
-                    lblWarnIE.Visible = True
-                Else
-                    lblWarnIE.Visible = False
-                End If
+                Try
+                    If InStr(FindAssociatedApplication(st), "xplore") Then
+                        lblWarnIE.Visible = True
+                    Else
+                        lblWarnIE.Visible = False
+                    End If
+                Catch ex2 As DllNotFoundException
+                    ' No shell32 (Mono): no file association to ask, so no warning, and the
+                    ' page settings below are still read.
+                End Try
             End If
             ' The config value can only turn the warning on, never off.
             If InStr(sBrowser, "xplore") Then

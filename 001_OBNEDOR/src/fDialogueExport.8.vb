@@ -171,6 +171,11 @@ Partial Public Class fDialogueExport
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The same upgrade/donate action as Form1's Buy button: the key form and the web page.
+    ''' </summary>
     Private Sub Contribute()
+        frmBuy.Show()
+        System.Diagnostics.Process.Start("https://genealogy-app.example/goproxml.php")
     End Sub
 End Class
