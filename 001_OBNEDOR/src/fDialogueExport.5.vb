@@ -274,7 +274,7 @@ Partial Public Class fDialogueExport
 
             ' Mid drops "btn" from the button name, so each person and view writes one file, and
             ' writing it again overwrites it.
-            sTempFile = gsFamilyPath & "my_files\" & sTitle & Mid(sender.name, 4) & ".htm "
+            sTempFile = gsFamilyPath & "my_files\" & sTitle & Mid(sender.name, 4) & ".htm"
 
             ' False means overwrite rather than append.
             Using sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(sTempFile, False)
@@ -531,7 +531,7 @@ Partial Public Class fDialogueExport
             End If
             sHtml &= "</body></html>"
             sHtml = Replace(sHtml, "\", "/")
-            sTempFile = gsFamilyPath & "my_files\" & sTitle & Mid(sender.name, 4) & ".htm "
+            sTempFile = gsFamilyPath & "my_files\" & sTitle & Mid(sender.name, 4) & ".htm"
             Using sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(sTempFile, False)
                 sw.WriteLine(sHtml)
                 sw.Close()
