@@ -65,7 +65,7 @@ Public Class PrintTests
     Public Sub TemplateChartsFillEveryBoxFromTheFamily()
         Dim f1 = StartWithFamily()
         Try
-            Dim aButtons() As String = {"btn8L", "btn8R", "btn8T", "btn8B", "btn16L", "btn16R", "btn16T", "btn16B", "btn32L", "btn32R", "btnPerson"}
+            Dim aButtons() As String = {"btn8L", "btn8R", "btn8T", "btn8B", "btn16L", "btn16R", "btn16T", "btn16B", "btn32L", "btn32R", "btnPerson", "btnFamily"}
             OnPrintDialog(f1, Sub(f)
                                   For Each sButton In aButtons
                                       Click(f, sButton)
@@ -85,6 +85,7 @@ Public Class PrintTests
                 Assert.Contains("<div class='td1'>" & sName & "</div>", sChart)
             Next
             Assert.Contains("Tom Smith", File.ReadAllText(MyFiles() & "Person Ann Smith b1980 view1.htm"))
+            Assert.Contains("Paul Baker", File.ReadAllText(aPages.Single(Function(p) p.EndsWith("view2.htm"))))
         Finally
             CloseAll()
         End Try
