@@ -88,87 +88,57 @@ Partial Public Class Form1
 
     Public Sub GetSpouse(ByVal iRow As Integer)
         'One line for each marriage of this person, in the order of gArrMarriage. Cell 6 holds the row in gArrMarriage
-        Try
-            Dim i As Integer
-            Dim iGridRow As Integer
-            Dim iSpouseRow As Integer
-            Dim iMeID As Integer
-            Dim sSpouseID As String
-            DataGridViewSpouse.Rows.Clear()
-            DataGridViewSpouse.AllowUserToAddRows = False
-            DataGridViewSpouse.AllowUserToDeleteRows = False
-            If iRow > gArrPerson.GetUpperBound(1) Then Exit Sub
-            iMeID = GetInteger(gArrPerson(0, iRow))
-            If iMeID < 0 Then Exit Sub
-            For i = 1 To gArrMarriage.GetUpperBound(1)
-                sSpouseID = ""
-                If GetInteger(gArrMarriage(1, i)) = iMeID Then
-                    sSpouseID = gArrMarriage(2, i)
-                ElseIf GetInteger(gArrMarriage(2, i)) = iMeID Then
-                    sSpouseID = gArrMarriage(1, i)
-                End If
-                If GetInteger(sSpouseID) > -1 Then
-                    iSpouseRow = GetGeneralRowFromID(gArrPerson, sSpouseID)
-                    If iSpouseRow > 0 Then
-                        iGridRow = DataGridViewSpouse.Rows.Add(1)
-                        With DataGridViewSpouse.Rows(iGridRow)
-                            .Cells(0).Value = iSpouseRow
-                            .Cells(1).Value = gArrPerson(0, iSpouseRow)
-                            .Cells(2).Value = gArrPerson(4, iSpouseRow) & " " & gArrPerson(2, iSpouseRow)
-                            .Cells(3).Value = GetYear(gArrPerson(7, iSpouseRow)) & "-" & GetYear(gArrPerson(9, iSpouseRow))
-                            .Cells(4).Value = gArrPerson(10, iSpouseRow)
-                            .Cells(5).Value = gArrPerson(11, iSpouseRow)
-                            .Cells(6).Value = i
-                        End With
-                    End If
-                End If
-            Next i
-            If DataGridViewSpouse.RowCount > 0 Then DataGridViewSpouse.CurrentCell = DataGridViewSpouse.Rows(0).Cells(2)
-        Catch ex As Exception
-            MsgBox(Err.Description, , "Get Spouse")
-        End Try
+        GetPartners(DataGridViewSpouse, gArrMarriage, iRow, "Get Spouse")
     End Sub
 
     Public Sub GetOther(ByVal iRow As Integer)
         'One line for each association of this person, in the order of gArrOther. Cell 6 holds the row in gArrOther
+        GetPartners(DataGridViewOther, gArrOther, iRow, "Get Other")
+    End Sub
+
+    ''' <summary>
+    ''' Fills dgv with the other person of each row of arrLinks (marriages or associations: left ID in
+    ''' column 1, right ID in column 2) that names the person in row iRow of gArrPerson.
+    ''' </summary>
+    Private Sub GetPartners(ByVal dgv As DataGridView, ByVal arrLinks(,) As String, ByVal iRow As Integer, ByVal sTitle As String)
         Try
             Dim i As Integer
             Dim iGridRow As Integer
-            Dim iOtherRow As Integer
+            Dim iPartnerRow As Integer
             Dim iMeID As Integer
-            Dim sOtherID As String
-            DataGridViewOther.Rows.Clear()
-            DataGridViewOther.AllowUserToAddRows = False
-            DataGridViewOther.AllowUserToDeleteRows = False
+            Dim sPartnerID As String
+            dgv.Rows.Clear()
+            dgv.AllowUserToAddRows = False
+            dgv.AllowUserToDeleteRows = False
             If iRow > gArrPerson.GetUpperBound(1) Then Exit Sub
             iMeID = GetInteger(gArrPerson(0, iRow))
             If iMeID < 0 Then Exit Sub
-            For i = 1 To gArrOther.GetUpperBound(1)
-                sOtherID = ""
-                If GetInteger(gArrOther(1, i)) = iMeID Then
-                    sOtherID = gArrOther(2, i)
-                ElseIf GetInteger(gArrOther(2, i)) = iMeID Then
-                    sOtherID = gArrOther(1, i)
+            For i = 1 To arrLinks.GetUpperBound(1)
+                sPartnerID = ""
+                If GetInteger(arrLinks(1, i)) = iMeID Then
+                    sPartnerID = arrLinks(2, i)
+                ElseIf GetInteger(arrLinks(2, i)) = iMeID Then
+                    sPartnerID = arrLinks(1, i)
                 End If
-                If GetInteger(sOtherID) > -1 Then
-                    iOtherRow = GetGeneralRowFromID(gArrPerson, sOtherID)
-                    If iOtherRow > 0 Then
-                        iGridRow = DataGridViewOther.Rows.Add(1)
-                        With DataGridViewOther.Rows(iGridRow)
-                            .Cells(0).Value = iOtherRow
-                            .Cells(1).Value = gArrPerson(0, iOtherRow)
-                            .Cells(2).Value = gArrPerson(4, iOtherRow) & " " & gArrPerson(2, iOtherRow)
-                            .Cells(3).Value = GetYear(gArrPerson(7, iOtherRow)) & "-" & GetYear(gArrPerson(9, iOtherRow))
-                            .Cells(4).Value = gArrPerson(10, iOtherRow)
-                            .Cells(5).Value = gArrPerson(11, iOtherRow)
+                If GetInteger(sPartnerID) > -1 Then
+                    iPartnerRow = GetGeneralRowFromID(gArrPerson, sPartnerID)
+                    If iPartnerRow > 0 Then
+                        iGridRow = dgv.Rows.Add(1)
+                        With dgv.Rows(iGridRow)
+                            .Cells(0).Value = iPartnerRow
+                            .Cells(1).Value = gArrPerson(0, iPartnerRow)
+                            .Cells(2).Value = gArrPerson(4, iPartnerRow) & " " & gArrPerson(2, iPartnerRow)
+                            .Cells(3).Value = GetYear(gArrPerson(7, iPartnerRow)) & "-" & GetYear(gArrPerson(9, iPartnerRow))
+                            .Cells(4).Value = gArrPerson(10, iPartnerRow)
+                            .Cells(5).Value = gArrPerson(11, iPartnerRow)
                             .Cells(6).Value = i
                         End With
                     End If
                 End If
             Next i
-            If DataGridViewOther.RowCount > 0 Then DataGridViewOther.CurrentCell = DataGridViewOther.Rows(0).Cells(2)
+            If dgv.RowCount > 0 Then dgv.CurrentCell = dgv.Rows(0).Cells(2)
         Catch ex As Exception
-            MsgBox(Err.Description, , "Get Other")
+            MsgBox(Err.Description, , sTitle)
         End Try
     End Sub
 
