@@ -22,8 +22,19 @@ Partial Class fBrowser
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.cboBrowser = New System.Windows.Forms.ComboBox()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.SuspendLayout()
+        '
+        'cboBrowser
+        '
+        Me.cboBrowser.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboBrowser.FormattingEnabled = True
+        Me.cboBrowser.Items.AddRange(New Object() {"Firefox", "Opera", "Chrome", "Safari", "Internet Explorer"})
+        Me.cboBrowser.Location = New System.Drawing.Point(12, 24)
+        Me.cboBrowser.Name = "cboBrowser"
+        Me.cboBrowser.Size = New System.Drawing.Size(183, 21)
+        Me.cboBrowser.TabIndex = 0
         '
         'btnSave
         '
@@ -32,7 +43,7 @@ Partial Class fBrowser
         Me.btnSave.Text = "Save"
         Me.btnSave.UseVisualStyleBackColor = True
         Me.btnSave.Name = "btnSave"
-        Me.btnSave.TabIndex = 0
+        Me.btnSave.TabIndex = 1
         '
         'fBrowser
         '
@@ -40,11 +51,17 @@ Partial Class fBrowser
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(300, 120)
         Me.Controls.Add(Me.btnSave)
+        Me.Controls.Add(Me.cboBrowser)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fBrowser"
-        Me.Text = "Browser"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Preferred browser"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents cboBrowser As System.Windows.Forms.ComboBox
 End Class

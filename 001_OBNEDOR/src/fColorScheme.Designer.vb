@@ -22,8 +22,19 @@ Partial Class fColorScheme
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.cboScheme = New System.Windows.Forms.ComboBox()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.SuspendLayout()
+        '
+        'cboScheme
+        '
+        Me.cboScheme.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboScheme.FormattingEnabled = True
+        Me.cboScheme.Items.AddRange(New Object() {"01 Standard", "02 Light", "03 Blue"})
+        Me.cboScheme.Location = New System.Drawing.Point(12, 24)
+        Me.cboScheme.Name = "cboScheme"
+        Me.cboScheme.Size = New System.Drawing.Size(183, 21)
+        Me.cboScheme.TabIndex = 0
         '
         'btnSave
         '
@@ -32,7 +43,7 @@ Partial Class fColorScheme
         Me.btnSave.Text = "Save"
         Me.btnSave.UseVisualStyleBackColor = True
         Me.btnSave.Name = "btnSave"
-        Me.btnSave.TabIndex = 0
+        Me.btnSave.TabIndex = 1
         '
         'fColorScheme
         '
@@ -40,11 +51,17 @@ Partial Class fColorScheme
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(300, 120)
         Me.Controls.Add(Me.btnSave)
+        Me.Controls.Add(Me.cboScheme)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fColorScheme"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Screen colours"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents cboScheme As System.Windows.Forms.ComboBox
 End Class

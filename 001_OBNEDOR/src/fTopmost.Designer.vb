@@ -22,8 +22,19 @@ Partial Class fTopmost
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.CheckBoxTopmost = New System.Windows.Forms.CheckBox()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.SuspendLayout()
+        '
+        'CheckBoxTopmost
+        '
+        Me.CheckBoxTopmost.AutoSize = True
+        Me.CheckBoxTopmost.Location = New System.Drawing.Point(12, 24)
+        Me.CheckBoxTopmost.Name = "CheckBoxTopmost"
+        Me.CheckBoxTopmost.Size = New System.Drawing.Size(250, 17)
+        Me.CheckBoxTopmost.TabIndex = 0
+        Me.CheckBoxTopmost.Text = "Keep the edit windows on top of other windows"
+        Me.CheckBoxTopmost.UseVisualStyleBackColor = True
         '
         'btnSave
         '
@@ -32,7 +43,7 @@ Partial Class fTopmost
         Me.btnSave.Text = "Save"
         Me.btnSave.UseVisualStyleBackColor = True
         Me.btnSave.Name = "btnSave"
-        Me.btnSave.TabIndex = 0
+        Me.btnSave.TabIndex = 1
         '
         'fTopmost
         '
@@ -40,11 +51,17 @@ Partial Class fTopmost
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(300, 120)
         Me.Controls.Add(Me.btnSave)
+        Me.Controls.Add(Me.CheckBoxTopmost)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
         Me.Name = "fTopmost"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Topmost"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents CheckBoxTopmost As System.Windows.Forms.CheckBox
 End Class
