@@ -63,6 +63,7 @@ Public Class OptionsTests
             OnForm("fStartOptions", Sub(f)
                                         CType(Member(f, "TextBoxStartID"), TextBox).Text = "1"
                                         CType(Member(f, "cboFamily"), ComboBox).SelectedItem = "Sample_Data"
+                                        CType(Member(f, "CheckBoxAncestralView"), CheckBox).Checked = True
                                         CType(Member(f, "CheckBoxStartMaximized"), CheckBox).Checked = True
                                         Click(f, "btnSave")
                                     End Sub)
@@ -71,7 +72,7 @@ Public Class OptionsTests
             StartForm1(False)
             Assert.Equal(1, CInt(Global_("giStartPersonID")))
             Assert.Equal("Sample_Data", CStr(Global_("gsStartFamilyName")))
-            Assert.False(CBool(Global_("gbStartAncestralView")))
+            Assert.NotNull(Application.OpenForms("fAscendants"))
             ' Without a window manager the window cannot report Maximized, so the flag Shown acts on is checked.
             Assert.True(CBool(Global_("gbStartMaximized")))
         Finally
