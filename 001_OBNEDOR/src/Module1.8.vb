@@ -269,10 +269,10 @@ Partial Module Module1
                     strLine = objSR.ReadLine()
                     ' Scheme headers are matched on the first two characters of the line only.
                     If Left(strLine, 2) = iScheme Then
-                        ' Reading continues until five lines containing "=" have been seen, and
-                        ' lines without "=" do not count. iKount is never reset, so only the first
-                        ' matching scheme section is applied.
-                        Do While iKount < 5
+                        ' Reading continues until five lines containing "=" have been seen or the
+                        ' file ends, and lines without "=" do not count. iKount is never reset, so
+                        ' only the first matching scheme section is applied.
+                        Do While iKount < 5 And strLine IsNot Nothing
                             strLine = objSR.ReadLine()
                             getIt = InStr(strLine, "=")
                             If getIt > 0 Then

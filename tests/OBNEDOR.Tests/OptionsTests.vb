@@ -102,6 +102,18 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub AColourSchemeOfFewerThanFiveColoursEndsWithTheFile()
+        Dim f1 = StartForm1()
+        Try
+            File.WriteAllLines(DataFile("colors.cnf"), {"01 Short", "Background=1E90FF"})
+            CallMethod("Module1", "GetColors", "01")
+            Assert.Equal(Color.FromArgb(30, 144, 255).ToArgb(), CType(Member(f1, "ToolStripContainer1"), ToolStripContainer).ContentPanel.BackColor.ToArgb())
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MarkEditsWithIsSavedAndReadAtTheNextStart()
         Dim f1 = StartForm1()
         Try
