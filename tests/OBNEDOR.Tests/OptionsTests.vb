@@ -84,9 +84,6 @@ Public Class OptionsTests
     Public Sub ColourSchemeIsSavedAndShownAtTheNextStart()
         Dim f1 = StartForm1()
         Try
-            ' The shipped colors.cnf, as the start command lays it in the data folder (NewDataFolder
-            ' looks for setup\ beside the shadow copy of the program, where it is not).
-            File.Copy(Path.Combine(Path.GetDirectoryName(New Uri(ProgramAssembly.CodeBase).LocalPath), "setup", "colors.cnf"), DataFile("colors.cnf"), True)
             OnForm("fColorScheme", Sub(f)
                                        CType(Member(f, "cboScheme"), ComboBox).SelectedItem = "03 Blue"
                                        Click(f, "btnSave")
