@@ -305,7 +305,7 @@ Partial Public Class Form1
                 .piRowSpouse = CInt(TextBoxCurrentRow.Text)
                 'present the spouse dialog with the focal person's DOB and DOD. User can totally change it
                 .TextBoxFocalDOB.Text = TextBoxDOB.Text
-                .TextBoxFocalDOD.Text = TextBoxWhereDied.Text
+                .TextBoxFocalDOD.Text = TextBoxDOD.Text
                 .Top = Me.Top + 50
                 .Left = Me.Left + 50
                 .ShowDialog()
@@ -537,7 +537,7 @@ Partial Public Class Form1
                 ' The association dialog is given the focal person's index in gArrPerson.
                 .piRowOther = CInt(TextBoxCurrentRow.Text)
                 .TextBoxFocalDOB.Text = TextBoxDOB.Text
-                .TextBoxFocalDOD.Text = TextBoxWhereDied.Text
+                .TextBoxFocalDOD.Text = TextBoxDOD.Text
                 .Top = Me.Top + 50
                 .Left = Me.Left + 50
                 .ShowDialog()

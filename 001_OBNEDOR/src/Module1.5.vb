@@ -333,7 +333,7 @@ Partial Module Module1
             ArrXMLFields(0, 3) = "3" : ArrXMLFields(1, 3) = "DateOfAssociation"
             ArrXMLFields(0, 4) = "4" : ArrXMLFields(1, 4) = "EndOfAssociation"
             ArrXMLFields(0, 5) = "5" : ArrXMLFields(1, 5) = "Notes"
-            ArrXMLFields(0, 6) = "6" : ArrXMLFields(1, 6) = "LastModified"
+            ArrXMLFields(0, 6) = "7" : ArrXMLFields(1, 6) = "LastModified"
 
             Dim DBOpen As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(sFile, False)
             strOut = "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?>" & vbLf & _
