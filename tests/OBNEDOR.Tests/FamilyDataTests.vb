@@ -6,14 +6,6 @@ Imports System.Linq
 ''' </summary>
 Public Class FamilyDataTests
 
-    ''' <summary>Answers the next InputBox (a Form without a Name) with this text and OK.</summary>
-    Private Sub Type(ByVal sText As String)
-        OnForm("", Sub(f)
-                       f.Controls.OfType(Of TextBox)().First().Text = sText
-                       f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                   End Sub)
-    End Sub
-
     Private Function Picker(ByVal f1 As OBNEDOR.Form1) As ToolStripComboBox
         Return CType(Member(f1, "ToolStripCboNames"), ToolStripComboBox)
     End Function
@@ -28,7 +20,7 @@ Public Class FamilyDataTests
     ''' from the picker.
     ''' </summary>
     Private Sub NewSmithFamily(ByVal f1 As OBNEDOR.Form1, ByVal sName As String)
-        Type(sName)
+        AnswerInputBox(sName)
         Click(f1, "ToolStripMenuNew")
         Pump(200)
         Dim p(18, 3) As String
@@ -61,7 +53,7 @@ Public Class FamilyDataTests
     Public Sub NewFamilyIsMadeListedAndOpened()
         Dim f1 = StartForm1()
         Try
-            Type("Smith")
+            AnswerInputBox("Smith")
             Click(f1, "ToolStripMenuNew")
             Pump(200)
             Assert.Equal("Smith", CStr(Global_("gsFamilyName")))
@@ -78,7 +70,7 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
-            Type("SmithCopy")
+            AnswerInputBox("SmithCopy")
             Click(f1, "NewCompleteCopyToolStripMenuItem")
             Pump(200)
             Assert.Equal("SmithCopy", CStr(Global_("gsFamilyName")))
@@ -95,7 +87,7 @@ Public Class FamilyDataTests
         Try
             NewSmithFamily(f1, "Smith")
             CallMethod(f1, "DoubleClickPerson", 3, 0)
-            Type("TomsLine")
+            AnswerInputBox("TomsLine")
             Click(f1, "ToolStripMenuNewCopy")
             Pump(200)
             Assert.Equal("TomsLine", CStr(Global_("gsFamilyName")))
@@ -110,7 +102,7 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
-            Type("Jones")
+            AnswerInputBox("Jones")
             Click(f1, "ToolStripMenuItemRename")
             Pump(200)
             Assert.Equal("Jones", CStr(Global_("gsFamilyName")))
@@ -149,7 +141,7 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
-            Type("smith")
+            AnswerInputBox("smith")
             Click(f1, "ToolStripMenuItemExportXYXchange")
             Pump(200)
             Dim sXYX As String = FamilyFile("Smith", "my_files\smith_zipped.xyx")
@@ -175,13 +167,13 @@ Public Class FamilyDataTests
     Public Sub XYXchangeExportAsksBeforeReplacingTheFileItWrote()
         Dim f1 = StartForm1()
         Try
-            Type("Smith")
+            AnswerInputBox("Smith")
             Click(f1, "ToolStripMenuNew")
             Pump(200)
-            Type("smith")
+            AnswerInputBox("smith")
             Click(f1, "ToolStripMenuItemExportXYXchange")
             Pump(200)
-            Type("smith")
+            AnswerInputBox("smith")
             Answer("OK", "No")
             Click(f1, "ToolStripMenuItemExportXYXchange")
             Pump(200)
@@ -196,7 +188,7 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
-            Type("smith")
+            AnswerInputBox("smith")
             Click(f1, "ToolStripMenuItemExportGedcom")
             Pump(200)
             Dim sGed As String = FamilyFile("Smith", "my_files\smith.ged")

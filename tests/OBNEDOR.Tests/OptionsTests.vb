@@ -11,14 +11,6 @@ Public Class OptionsTests
         Return CStr(Global_("gsFilePath")).Replace("\", "/") & sName
     End Function
 
-    ''' <summary>Answers the next InputBox (a form with no Name) with this text and OK.</summary>
-    Private Shared Sub AnswerInputBox(ByVal sText As String)
-        OnForm("", Sub(f)
-                       f.Controls.OfType(Of TextBox)().First().Text = sText
-                       f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                   End Sub)
-    End Sub
-
     <Fact>
     Public Sub TopmostIsSavedAndReadAtTheNextStart()
         Dim f1 = StartForm1()

@@ -63,37 +63,13 @@ Public Class SourceTests
         Return CType(Member(f1, "DataGridViewSource"), DataGridView)
     End Function
 
-    ''' <summary>Answers Mono's Open file dialog, which has no Name: types the path in its file name box and clicks Open.</summary>
-    Private Sub OnOpenFileDialog(ByVal sFile As String)
-        OnForm("", Sub(f)
-                       Dim aAll = AllControls(f)
-                       aAll.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
-                       ' Mono's dialog may still be making thumbnails of the folder; Open waits for them.
-                       Dim t As New Timer With {.Interval = 500}
-                       AddHandler t.Tick, Sub()
-                                              t.Stop()
-                                              aAll.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
-                                          End Sub
-                       t.Start()
-                   End Sub)
-    End Sub
-
-    Private Function AllControls(ByVal c As Control) As List(Of Control)
-        Dim a As New List(Of Control)
-        For Each child As Control In c.Controls
-            a.Add(child)
-            a.AddRange(AllControls(child))
-        Next
-        Return a
-    End Function
-
     <Fact>
     Public Sub AddSourceCopiesAFileIntoLinksAndLinksItToThePerson()
         Dim f1 = StartWithFamily()
         Try
             OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
             OnForm("fDialogue3Buttons", Sub(f) Click(f, "Button1"))
-            OnOpenFileDialog(OutsidePicture())
+            ChooseFile(OutsidePicture())
             Click(f1, "btnAddSource")
             Pump(200)
             Answer("Yes")
@@ -132,7 +108,7 @@ Public Class SourceTests
     Public Sub DefaultPictureIsShownAndRemoved()
         Dim f1 = StartWithFamily()
         Try
-            OnOpenFileDialog(OutsidePicture())
+            ChooseFile(OutsidePicture())
             CType(Member(f1, "lblNoPicture"), Label).GetType().GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Member(f1, "lblNoPicture"), New Object() {EventArgs.Empty})
             Pump(200)
             Click(Application.OpenForms("fAddSource"), "btnSaveAsID")

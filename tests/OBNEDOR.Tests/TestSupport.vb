@@ -73,12 +73,32 @@ Public Module TestSupport
         EnsurePump()
     End Sub
 
-    ''' <summary>The next Open or Save file dialog gets this full path typed in and confirmed.</summary>
+    ''' <summary>
+    ''' The next Open or Save file dialog goes to the file's folder, then gets its name typed in and
+    ''' confirmed. Mono's dialog may start in a folder it remembers that is gone (then it hangs on a
+    ''' full path) or still be making thumbnails, so each step waits a little.
+    ''' </summary>
     Public Sub ChooseFile(ByVal sPath As String)
         OnForm("DialogForm", Sub(f)
-                                 f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sPath
-                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                                 Dim cbo = f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                 Dim btn = f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save")
+                                 cbo.Text = Path.GetDirectoryName(sPath) & "/"
+                                 Dim dGo As Date = Now.AddMilliseconds(300)
+                                 OnCondition(Function() Now > dGo, Sub()
+                                                                        btn.PerformClick()
+                                                                        cbo.Text = Path.GetFileName(sPath)
+                                                                        Dim dOpen As Date = Now.AddMilliseconds(300)
+                                                                        OnCondition(Function() Now > dOpen, Sub() btn.PerformClick())
+                                                                    End Sub)
                              End Sub)
+    End Sub
+
+    ''' <summary>Answers the next InputBox (a form with no Name) with this text and OK.</summary>
+    Public Sub AnswerInputBox(ByVal sText As String)
+        OnForm("", Sub(f)
+                       f.Controls.OfType(Of TextBox)().First().Text = sText
+                       f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                   End Sub)
     End Sub
 
     Private Sub EnsurePump()
