@@ -100,4 +100,73 @@ Public Class FamilyEditTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Clicks an Action button whose dialog is fclsChildAddPerson and saves a person of this sex
+    ''' and given name (and family name, if given) in it; returns the dialog's no-parent notice if it showed.
+    ''' </summary>
+    Private Shared Function AddPerson(ByVal f1 As OBNEDOR.Form1, ByVal sButton As String, ByVal sSex As String, ByVal sGiven As String,
+                                      Optional ByVal sSurname As String = "") As String
+        Dim sNotice As String = Nothing
+        OnForm("fclsChildAddPerson", Sub(f)
+                                         Dim lbl = CType(Member(f, "lblNoParent"), Label)
+                                         If lbl.Visible Then sNotice = lbl.Text
+                                         CType(Member(f, "ComboBoxSex"), ComboBox).Text = sSex
+                                         SetText(f, "TextBoxForename", sGiven)
+                                         If sSurname <> "" Then SetText(f, "TextBoxSurname", sSurname)
+                                         Click(f, "btnSave")
+                                     End Sub)
+        Click(f1, sButton)
+        Return sNotice
+    End Function
+
+    ''' <summary>The person's father and mother IDs in people.xml, as "father,mother".</summary>
+    Private Shared Function ParentsOf(ByVal sGiven As String) As String
+        Dim p = FamilyXml("people.xml").SelectSingleNode("//person[GivenNames='" & sGiven & "']")
+        Return p.SelectSingleNode("IDofFather").InnerText & "," & p.SelectSingleNode("IDofMother").InnerText
+    End Function
+
+    Private Shared Function Couple(ByVal marriage As XmlNode) As String
+        Return marriage.SelectSingleNode("MaleID").InnerText & "," & marriage.SelectSingleNode("FemaleID").InnerText
+    End Function
+
+    <Fact>
+    Public Sub AddSiblingWithNoParentInventsUnknownParentsAndAddChildTakesTheSpouseAsOtherParent()
+        Dim f1 = StartWithFamily(PersonXml("1", "Smith", "John", "M"))
+        Try
+            ' Message boxes get their first button: OK to the unknown-parents notice.
+            Dim sNotice = AddPerson(f1, "btnSibling", "F", "Jane")
+            Assert.False(String.IsNullOrEmpty(sNotice)) 'the no-parent notice is not blank
+            Assert.Equal("3,4", ParentsOf("Jane"))
+            Assert.Equal("3,4", ParentsOf("John"))
+            Assert.StartsWith("unknown father of Jane", FamilyXml("people.xml").SelectSingleNode("//person[@ID='3']/GivenNames").InnerText)
+            Assert.Equal("3,4", Couple(FamilyXml("marriages.xml").SelectSingleNode("//marriage")))
+            ' The unknown father's child is offered his wife as the other parent.
+            CallMethod(f1, "DoubleClickPerson", 3, 0)
+            AddPerson(f1, "btnChild", "M", "Tom")
+            Assert.Equal("3,4", ParentsOf("Tom"))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AddFatherAndMotherOfferTheParentsMarriageAndAddOtherLinksNoOne()
+        Dim f1 = StartWithFamily(PersonXml("1", "Smith", "John", "M"))
+        Try
+            ' Message boxes get their first button: Yes to the parents' marriage, OK and Yes to
+            ' the two warnings of Add Other.
+            AddPerson(f1, "btnFather", "M", "Albert")
+            AddPerson(f1, "btnMother", "F", "Betty", "Brown") 'Add Mother gives no family name
+            Assert.Equal("2,3", ParentsOf("John"))
+            Assert.Contains(Messages, Function(m) m.StartsWith("Do you want to show a marriage for the parents of"))
+            Assert.Equal("2,3", Couple(FamilyXml("marriages.xml").SelectSingleNode("//marriage")))
+            AddPerson(f1, "btnOtherNotRelated", "U", "Otto", "Green")
+            Assert.Equal(",", ParentsOf("Otto"))
+            Assert.Equal(4, FamilyXml("people.xml").SelectNodes("//person").Count)
+            Assert.Equal(1, FamilyXml("marriages.xml").SelectNodes("//marriage").Count)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
 End Class
