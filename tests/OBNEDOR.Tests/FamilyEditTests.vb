@@ -169,4 +169,24 @@ Public Class FamilyEditTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ChangeSequenceMovesTheSecondMarriageFirst()
+        Dim f1 = StartWithFamily(PersonXml("1", "Smith", "John", "M") & PersonXml("2", "Brown", "Ann", "F") & PersonXml("3", "Green", "Bea", "F"),
+            "<marriage ID=""1""><MaleID>1</MaleID><FemaleID>2</FemaleID><DateOfMarriage>1925</DateOfMarriage><EndOfMarriage /><Notes /><LastModified /></marriage>" &
+            "<marriage ID=""2""><MaleID>1</MaleID><FemaleID>3</FemaleID><DateOfMarriage>1940</DateOfMarriage><EndOfMarriage /><Notes /><LastModified /></marriage>")
+        Try
+            OnForm("fSeeReorderRelationship", Sub(f)
+                                                  CType(Member(f, "ListBox1"), ListBox).SelectedIndex = 1
+                                                  Click(f, "cmdUp")
+                                                  f.DialogResult = DialogResult.Cancel
+                                              End Sub)
+            Click(f1, "btnSeeMarriage")
+            Dim aFemales = FamilyXml("marriages.xml").SelectNodes("//marriage/FemaleID").Cast(Of XmlNode)().Select(Function(n) n.InnerText).ToArray()
+            Assert.Equal({"3", "2"}, aFemales)
+            Assert.Equal("Bea Green", CType(Member(f1, "DataGridViewSpouse"), DataGridView).Rows(0).Cells(2).Value)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
 End Class
