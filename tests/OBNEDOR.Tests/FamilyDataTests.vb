@@ -149,8 +149,7 @@ Public Class FamilyDataTests
             OnForm("fImportXYX", Sub(f)
                                      CType(Member(f, "TextBoxFile"), TextBox).Text = sXYX
                                      CType(Member(f, "TextBoxName"), TextBox).Text = "Back"
-                                     ' Clicked after this handler returns, so that the message the import shows is answered.
-                                     f.BeginInvoke(New Action(Sub() Click(f, "btnImport")))
+                                     Click(f, "btnImport")
                                  End Sub)
             Click(f1, "ToolStripMenuItemImportXYXchange")
             Pump(200)

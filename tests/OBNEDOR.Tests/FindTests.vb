@@ -201,7 +201,7 @@ Public Class FindTests
             OnForm("fGetAltFamily", Sub(f)
                                         CType(Member(f, "cboNames"), ComboBox).SelectedItem = "Browns"
                                         Answer("OK")
-                                        f.BeginInvoke(Sub() Click(f, "Button1"))
+                                        Click(f, "Button1")
                                     End Sub)
             Click(f1, "CompareAnotherFamilyToolStripMenuItem")
             Assert.Equal("Browns", CStr(Global_("gsFamilyNameAltFamily")))
@@ -216,7 +216,7 @@ Public Class FindTests
 
             OnForm("fGetAltFamily", Sub(f)
                                         Answer("Yes")
-                                        f.BeginInvoke(Sub() Click(f, "Button2"))
+                                        Click(f, "Button2")
                                     End Sub)
             Click(f1, "CompareAnotherFamilyToolStripMenuItem")
             Assert.Equal("", CStr(Global_("gsFamilyNameAltFamily")))

@@ -44,15 +44,14 @@ Public Class PrintTests
     End Function
 
     ''' <summary>
-    ''' Opens the dialog with the Print tab's button, runs a on it, then closes it. a runs from the
-    ''' dialog's own message queue, so that the message boxes it raises are answered; the dialog is
-    ''' closed by its DialogResult (its Close from the tests' timer did not end ShowDialog under Mono).
+    ''' Opens the dialog with the Print tab's button, runs a on it, then closes it by its DialogResult
+    ''' (its Close from the tests' timer did not end ShowDialog under Mono).
     ''' </summary>
     Private Shared Sub OnPrintDialog(ByVal f1 As OBNEDOR.Form1, ByVal a As Action(Of Form))
-        OnForm("fDialogueExport", Sub(f) f.BeginInvoke(New MethodInvoker(Sub()
-                                                                             a(f)
-                                                                             f.DialogResult = DialogResult.Cancel
-                                                                         End Sub)))
+        OnForm("fDialogueExport", Sub(f)
+                                      a(f)
+                                      f.DialogResult = DialogResult.Cancel
+                                  End Sub)
         CType(Member(f1, "TabControl1"), TabControl).SelectedTab = CType(Member(f1, "TabPage6"), TabPage)
         Click(f1, "btnPrint")
     End Sub
