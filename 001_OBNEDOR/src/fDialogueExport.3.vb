@@ -312,8 +312,29 @@ Partial Public Class fDialogueExport
 	End Function
 
 	''' <summary>
-	''' Lists everyone whose father or mother ID matches, tagging those who match only one parent,
-	''' in gArrPerson order. Returns "" after showing any error.
+	''' True for the child in row iRow who is to be tagged "(same father)" or "(same mother)". With
+	''' both parent IDs given, that is a child of only one of them. With -1 for one parent, it is a
+	''' child whose other parent is not the other parent of any other child of the given parent.
+	''' </summary>
+	Private Function SharesJustOneParent(ByVal iRow As Integer, ByVal iFatherID As Integer, ByVal iMotherID As Integer) As Boolean
+		If iFatherID <> -1 And iMotherID <> -1 Then
+			Return Not (Val(gArrPerson(10, iRow)) = iFatherID And Val(gArrPerson(11, iRow)) = iMotherID)
+		End If
+		Dim iOther As Integer = IIf(iFatherID = -1, 10, 11)
+		Dim bOthers As Boolean = False
+		For i As Integer = 1 To gArrPerson.GetUpperBound(1)
+			If i <> iRow And (Val(gArrPerson(10, i)) = iFatherID Or Val(gArrPerson(11, i)) = iMotherID) Then
+				If Val(gArrPerson(iOther, i)) = Val(gArrPerson(iOther, iRow)) Then Return False
+				bOthers = True
+			End If
+		Next
+		Return bOthers
+	End Function
+
+	''' <summary>
+	''' Lists everyone whose father or mother ID matches, tagging those who share just one parent
+	''' with the others (see SharesJustOneParent), in gArrPerson order. Returns "" after showing
+	''' any error.
 	''' </summary>
 	Private Function GetChildrenForOutput(ByVal iFatherID As Integer, ByVal iMotherID As Integer) As String
 		Try
@@ -323,7 +344,7 @@ Partial Public Class fDialogueExport
 
 			For i = 1 To gArrPerson.GetUpperBound(1)
 				If Val(gArrPerson(10, i)) = iFatherID Or Val(gArrPerson(11, i)) = iMotherID Then
-					If Val(gArrPerson(10, i)) = iFatherID And Val(gArrPerson(11, i)) = iMotherID Then
+					If Not SharesJustOneParent(i, iFatherID, iMotherID) Then
 						' The flags False, True are the same as for the "Focal Person" heading,
 						' unlike the chart boxes and sibling entries, which use True, False.
 						sChildren = sChildren & getPersonFromID(CInt(Val(gArrPerson(0, i))), False, True, False, 40, True, 1, True) & "<br>"

@@ -49,9 +49,9 @@ Partial Public Class fDialogueExport
                 sTmp = ""
 
                 sTmp = getPersonFromID(iParent(0, 0), True, False, False, 40, True, 1, True) & "<br><br>" & getPersonFromID(iParent(0, 1), True, False, False, 40, True, 1, True)
-                ' With both parents empty, only the separator is left, so this test means neither
-                ' parent is known.
-                If sTmp <> "<br><br>" Then
+                ' getPersonFromID gives "&nbsp;" for no person, so this test means neither parent
+                ' is known.
+                If sTmp <> "&nbsp;<br><br>&nbsp;" Then
                     sAll = Replace(sAll, "aaaparents1", "<span class='subheading'>Parents</span><br>" & sTmp)
                 Else
                     sAll = Replace(sAll, "aaaparents1", "Parents not known")
@@ -191,7 +191,7 @@ Partial Public Class fDialogueExport
                 sTmp = ""
 
                 sTmp = getPersonFromID(iParent(0, 0), True, False, False, 40, True, 1, True) & "<br><br>" & getPersonFromID(iParent(0, 1), True, False, False, 40, True, 1, True)
-                If sTmp <> "<br><br>" Then
+                If sTmp <> "&nbsp;<br><br>&nbsp;" Then
                     sAll = Replace(sAll, "aaaparents1", "<span class='subheading'>Parents</span><br>" & sTmp)
                 Else
                     sAll = Replace(sAll, "aaaparents1", "Parents not known")
@@ -221,7 +221,7 @@ Partial Public Class fDialogueExport
                 sTmp = ""
 
                 sTmp = getPersonFromID(iParent(1, 0), True, False, False, 40, True, 1, True) & "<br><br>" & getPersonFromID(iParent(1, 1), True, False, False, 40, True, 1, True)
-                If sTmp <> "<br><br>" Then
+                If sTmp <> "&nbsp;<br><br>&nbsp;" Then
                     sAll = Replace(sAll, "aaaparents2", "<span class='subheading'>Parents</span><br>" & sTmp)
                 Else
                     sAll = Replace(sAll, "aaaparents2", "Parents not known")

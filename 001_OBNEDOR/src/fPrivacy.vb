@@ -49,14 +49,14 @@ Public Class fPrivacy
                 End If
             Loop
             FileClose(1)
-            ' Set only after the file is read to the end. A missing or unreadable file leaves it
-            ' False and the controls keep their designer values.
+            ' Set only after the file is read to the end. An unreadable file leaves it False and
+            ' the controls keep their designer values.
             pLoaded = True
         Catch ex As Exception
-            ' Error 53 is file not found, which happens before the first save. It is ignored so
-            ' the designer defaults stay.
+            ' Error 53 is file not found, which happens before the first save. The designer
+            ' defaults stay and are shown like a file's values.
             If Err.Number = 53 Then
-                ' file not found
+                pLoaded = True
             Else
                 MsgBox(Err.Description, , Err.Number)
             End If

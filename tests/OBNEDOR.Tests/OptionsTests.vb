@@ -140,6 +140,27 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub PrivacyBeforeAnyFileFollowsTheChangesInTheSummaryAndBoxes()
+        Dim f1 = StartForm1()
+        Try
+            Dim sSummary As String = ""
+            Dim bForename As Boolean
+            OnForm("fPrivacy", Sub(f)
+                                   CType(Member(f, "CheckBoxReplaceForenames"), CheckBox).Checked = True
+                                   sSummary = CType(Member(f, "TextBoxExplain"), TextBox).Text
+                                   bForename = CType(Member(f, "TextBoxForename"), TextBox).Enabled
+                                   Click(f, "BtnCancel")
+                               End Sub)
+            Click(f1, "ToolStripMenuItemPrivacyRules")
+            Assert.Contains("forenames will be replaced", sSummary)
+            Assert.True(bForename)
+            Assert.False(File.Exists(DataFile("xyprivacy.cnf")))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WebFolderIsSavedInLowerCaseForTheFamily()
         Dim f1 = StartForm1()
         Try

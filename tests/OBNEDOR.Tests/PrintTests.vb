@@ -10,7 +10,7 @@ Public Class PrintTests
     Private Shared ReadOnly People() As String = {"1,Smith,Ann,F,1980,2,3", "2,Smith,John,M,1950,4,5",
         "3,Jones,Mary,F,1952,6,7", "4,Smith,George,M,1920,,", "5,Brown,Edith,F,1922,,", "6,Jones,Fred,M,1925,,",
         "7,Green,Alice,F,1927,,", "8,Smith,Tom,M,1982,2,3", "9,Baker,Paul,M,1978,,", "10,Baker,Lucy,F,2005,9,1",
-        "11,Baker,Ben,M,2030,,10"}
+        "11,Baker,Ben,M,2030,,10", "12,Baker,Sam,M,2008,9,1"}
     Private Shared ReadOnly Ancestors() As String = {"John Smith", "Mary Jones", "George Smith", "Edith Brown", "Fred Jones", "Alice Green"}
     Private Shared ReadOnly sPath As String = Environment.GetEnvironmentVariable("PATH")
     Private Shared sOpened As String
@@ -85,6 +85,33 @@ Public Class PrintTests
             Next
             Assert.Contains("Tom Smith", File.ReadAllText(MyFiles() & "Person Ann Smith b1980 view1.htm"))
             Assert.Contains("Paul Baker", File.ReadAllText(aPages.Single(Function(p) p.EndsWith("view2.htm"))))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PersonAndFamilyPagesSayParentsNotKnownAndMarkOnlyHalfSiblings()
+        Dim f1 = StartWithFamily()
+        Try
+            ' Paul, who has no parents, and his children Lucy and Sam by Ann.
+            Dim iPaul As Integer = CInt(CallMethod("Module1", "GetPersonRowFromID", "9"))
+            CallMethod(f1, "DoubleClickPerson", iPaul, 0)
+            OnPrintDialog(f1, Sub(f)
+                                  Click(f, "btnPerson")
+                                  Click(f, "btnFamily")
+                              End Sub)
+            Dim sPerson As String = File.ReadAllText(MyFiles() & "Person Paul Baker b1978 view1.htm")
+            Assert.Contains("Parents not known", sPerson)
+            Assert.Contains("Sam Baker", sPerson)
+            Assert.DoesNotContain("(same", sPerson)
+            Assert.Contains("Parents not known", File.ReadAllText(Directory.GetFiles(MyFiles(), "*view2.htm").Single()))
+
+            ' With Sam's mother unknown, Lucy and Sam share only their father.
+            CType(Global_("gArrPerson"), String(,))(11, CInt(CallMethod("Module1", "GetPersonRowFromID", "12"))) = ""
+            OnPrintDialog(f1, Sub(f) Click(f, "btnPerson"))
+            sPerson = File.ReadAllText(MyFiles() & "Person Paul Baker b1978 view1.htm")
+            Assert.Contains("Lucy Baker&nbsp; b:2005</div> (same father)", sPerson)
         Finally
             CloseAll()
         End Try
