@@ -180,16 +180,16 @@ Partial Public Class Form1
             fDialogue3Buttons.ShowDialog()
 
             ' gsDialogueReturn is set by the dialog; Cancel, or any other value, falls through
-            ' with no change.
+            ' with no change. After an Add, fAddSource's Save or Cancel decides what is kept, so
+            ' tidying, which saves, runs only for the other choices.
             Select Case gsDialogueReturn
                 Case "AddSource"
                     AddSource("Link")
                 Case "AddURL"
                     AddURL(gsURL)
+                Case Else
+                    TidyUpSource()
             End Select
-
-            ' Tidying runs after every choice, including Cancel.
-            TidyUpSource()
 
         Catch ex As Exception
             MsgBox(Err.Description, vbOKOnly, "OBNEDOR")

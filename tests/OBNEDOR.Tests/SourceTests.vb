@@ -105,6 +105,30 @@ Public Class SourceTests
     End Sub
 
     <Fact>
+    Public Sub CancelAfterAddLeavesTheSourcesAsTheyWere()
+        Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter"), Link(1, 1, "first"))
+        Try
+            Dim sSources As String = FamilyFile("sources.xml")
+            Dim sLinks As String = FamilyFile("linkpeoplesources.xml")
+            OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
+            OnForm("fDialogue3Buttons", Sub(f)
+                                            CType(Member(f, "TextBox2"), TextBox).Text = "https://example.org/census"
+                                            Click(f, "Button2")
+                                        End Sub)
+            Click(f1, "btnAddSource")
+            Pump(200)
+            Click(Application.OpenForms("fAddSource"), "btnCancel")
+            Pump(200)
+            Assert.Equal(sSources, FamilyFile("sources.xml"))
+            Assert.Equal(sLinks, FamilyFile("linkpeoplesources.xml"))
+            CallMethod(f1, "DoubleClickPerson", 1, 0)
+            Assert.Equal(1, SourceGrid(f1).RowCount)
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DefaultPictureIsShownAndRemoved()
         Dim f1 = StartWithFamily()
         Try
