@@ -136,6 +136,8 @@ Partial Public Class Form1
             '---- Deletion of Person comes last
             gArrPerson(0, giFocalRow) = ""
             SavePersonXML()
+            ' drops the links of people who no longer exist
+            TidyUpSource()
             '
             StartFromScratch()
             '

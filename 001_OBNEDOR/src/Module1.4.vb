@@ -97,9 +97,8 @@ Partial Module Module1
                 Form1.ProgressBar1.Visible = True
                 Form1.btnStop.Visible = True
             End If
-            ' lok(1) is non-zero only when at least two tops were found. Otherwise it is the spare
-            ' slot.
-            If lok(1) <> 0 Then
+            ' lok(0) is non-zero when at least one top was found. Otherwise it is the spare slot.
+            If lok(0) <> 0 Then
                 For m = 0 To lok.GetUpperBound(0) - 1
                     sInclude(m) = lok(m)
                     ReDim Preserve sInclude(sInclude.GetUpperBound(0) + 1)
@@ -107,7 +106,8 @@ Partial Module Module1
             End If
             li = lok
 
-            Do While li.GetUpperBound(0) > 1 ' anomalous situation in a 30 generation family
+            ' Down one generation a pass, until a generation has no children and li holds only 0.
+            Do While li(0) > 0
                 iDepth += 1
 
                 ReDim sOtherInclude(0)
@@ -162,7 +162,7 @@ Partial Module Module1
             Loop
 
 
-            If sInclude.GetUpperBound(0) > 1 Then
+            If sInclude.GetUpperBound(0) > 0 Then
 
                 ' add marriages to sOtherInclude
                 Array.Sort(sInclude)

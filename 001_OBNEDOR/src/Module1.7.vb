@@ -367,7 +367,7 @@ Partial Module Module1
                         'Add any surname
                         writer.WriteLine("2 ALIA " & (gArrPerson(3, iPerson)))
                     End If
-                    writer.WriteLine("1 SEX_ " & (gArrPerson(6, iPerson)))
+                    writer.WriteLine("1 SEX " & (gArrPerson(6, iPerson)))
                     'Birth date
                     If (gArrPerson(7, iPerson)) <> "" Then
                         writer.WriteLine("1 BIRT")

@@ -29,15 +29,15 @@ Partial Module Module1
         ' Swaps any 2 rows of a 2 D array
 
         Try
-            Dim sTemp(aArr.GetUpperBound(0) - 1) As String
+            Dim sTemp(aArr.GetUpperBound(0)) As String
             Dim i As Integer
-            For i = 0 To aArr.GetUpperBound(0) - 1
+            For i = 0 To aArr.GetUpperBound(0)
                 sTemp(i) = aArr(i, iRow1)   ' save row1
             Next
-            For i = 0 To aArr.GetUpperBound(0) - 1
+            For i = 0 To aArr.GetUpperBound(0)
                 aArr(i, iRow1) = aArr(i, iRow2) 'copy row 2 to row 1
             Next
-            For i = 0 To aArr.GetUpperBound(0) - 1
+            For i = 0 To aArr.GetUpperBound(0)
                 aArr(i, iRow2) = sTemp(i)  ' overwrite row 2 with saved rows 1
             Next
             SwapRowsAnyArray = True

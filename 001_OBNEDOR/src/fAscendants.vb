@@ -683,7 +683,8 @@ Public Class fAscendants
         End Try
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        seeAscendants(Button2.Tag)
+        giFocalRow = Button2.Tag
+        seeAscendants(giFocalRow)
     End Sub
     Private Sub DataGridViewGrandChildren_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewGrandChildren.CellClick
         Try

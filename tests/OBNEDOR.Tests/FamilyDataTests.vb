@@ -82,16 +82,28 @@ Public Class FamilyDataTests
     End Sub
 
     <Fact>
-    Public Sub ExtractedCopyHoldsThePersonOnScreenAndAncestors()
+    Public Sub ExtractedCopyHoldsThePersonOnScreenTheirAncestorsAndAllTheirDescendants()
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
-            CallMethod(f1, "DoubleClickPerson", 3, 0)
-            AnswerInputBox("TomsLine")
-            Click(f1, "ToolStripMenuNewCopy")
-            Pump(200)
-            Assert.Equal("TomsLine", CStr(Global_("gsFamilyName")))
-            Assert.Equal({"John", "Mary", "Tom"}, GivenNames())
+            ' Tom's daughter Ann, her mother not known, and Alice, who is no kin.
+            Dim p = CType(Global_("gArrPerson"), String(,))
+            ReDim Preserve p(18, 5)
+            p(0, 4) = "4" : p(2, 4) = "Smith" : p(4, 4) = "Ann" : p(6, 4) = "F" : p(10, 4) = "3" : p(11, 4) = ""
+            p(0, 5) = "5" : p(2, 5) = "Jones" : p(4, 5) = "Alice" : p(6, 5) = "F" : p(10, 5) = "" : p(11, 5) = ""
+            SetGlobal("gArrPerson", p)
+            CallMethod("Module1", "SavePersonXML")
+            For Each kv In {New KeyValuePair(Of String, Integer)("AnnsLine", 4), New KeyValuePair(Of String, Integer)("JohnsLine", 1)}
+                Picker(f1).SelectedItem = "Smith"
+                Pump(200)
+                CallMethod(f1, "DoubleClickPerson", CInt(CallMethod("Module1", "GetPersonRowFromID", CStr(kv.Value))), 0)
+                AnswerInputBox(kv.Key)
+                Click(f1, "ToolStripMenuNewCopy")
+                Pump(200)
+                Assert.Equal(kv.Key, CStr(Global_("gsFamilyName")))
+                Assert.Equal({"Ann", "John", "Mary", "Tom"}, GivenNames())
+            Next
+            Assert.Contains("<MaleID>1</MaleID>", File.ReadAllText(FamilyFile("AnnsLine", "marriages.xml")))
         Finally
             CloseAll()
         End Try
@@ -195,6 +207,7 @@ Public Class FamilyDataTests
             Assert.Contains("1 NAME John /Smith/", sText)
             Assert.Contains("1 NAME Mary /Smith/", sText)
             Assert.Contains("1 NAME Tom /Smith/", sText)
+            Assert.Contains("1 SEX F", sText)
             Assert.Contains(String.Join(Environment.NewLine, "0 @F1@ FAM", "1 HUSB @I1@", "1 WIFE @I2@", "1 CHIL @I3@"), sText)
 
             Dim rg As New ReadGedcom.Form1
@@ -209,6 +222,7 @@ Public Class FamilyDataTests
             Assert.Equal({"John", "Mary", "Tom"}, GivenNames())
             Dim m = CType(Global_("gArrMarriage"), String(,))
             Dim p = CType(Global_("gArrPerson"), String(,))
+            Assert.Equal("F", p(6, CInt(CallMethod("Module1", "GetPersonRowFromID", "2"))))
             Dim aCouples = Enumerable.Range(1, m.GetUpperBound(1)).Where(Function(i) m(0, i) <> "") _
                 .Select(Function(i) p(4, CInt(CallMethod("Module1", "GetPersonRowFromID", m(1, i)))) & "+" & p(4, CInt(CallMethod("Module1", "GetPersonRowFromID", m(2, i))))).ToArray()
             Assert.Equal({"John+Mary"}, aCouples)

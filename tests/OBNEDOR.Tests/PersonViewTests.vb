@@ -228,6 +228,7 @@ Public Class PersonViewTests
     Public Sub DeletePersonRemovesThemAndTheirLinks()
         Dim f1 = StartWithFamily()
         Try
+            File.WriteAllText(FamilyFolder() & "links/letter.txt", "A letter")
             f1.DoubleClickPerson(5)
             Answer("Yes", "Yes")
             Click(f1, "btnDelete")
@@ -236,6 +237,13 @@ Public Class PersonViewTests
             f1.DoubleClickPerson(BOB)
             Assert.Equal(0, Grid(f1, "DataGridViewSpouse").RowCount)
             Assert.Equal("Dan Smith", Names(Grid(f1, "DataGridViewChildren")))
+            ' Sue's link to the letter goes with her; Bob's stays.
+            f1.DoubleClickPerson(4)
+            Answer("Yes", "Yes")
+            Click(f1, "btnDelete")
+            Dim sLinks As String = File.ReadAllText(FamilyFolder() & "linkpeoplesources.xml")
+            Assert.DoesNotContain("<PersonID>4</PersonID>", sLinks)
+            Assert.Contains("<PersonID>3</PersonID>", sLinks)
         Finally
             CloseAll()
         End Try
@@ -299,10 +307,13 @@ Public Class PersonViewTests
                                  sNotes = Member(f, "TextBox1").Text
                                  Click(f, "btnClose")
                              End Sub)
+            Click(fA, "Lab32")
+            Assert.Equal("Ann Jones - Children and Ancestors", fA.Text)
+            ' Reset goes back to Bob, and the notes are his.
+            Click(fA, "Button2")
             Click(fA, "Lab20Notes")
             Assert.Equal("Bob kept bees.", sNotes)
             Click(fA, "Lab32")
-            Assert.Equal("Ann Jones - Children and Ancestors", fA.Text)
             Click(fA, "Button1")
             Pump()
             Assert.Equal("2", Box(f1, "TextBoxID").Text)

@@ -50,9 +50,9 @@ Public Class SourceTests
             "<LastModified>2020-01-01 00:00:00 by: x</LastModified>" & vbLf & "</source>" & vbLf
     End Function
 
-    Private Function Link(ByVal iPerson As Integer, ByVal iSource As Integer, ByVal sComment As String) As String
+    Private Function Link(ByVal iPerson As Integer, ByVal iSource As Integer, ByVal sComment As String, Optional ByVal sBy As String = "x") As String
         Return "<link>" & vbLf & "<PersonID>" & iPerson & "</PersonID>" & vbLf & "<SourceID>" & iSource & "</SourceID>" & vbLf &
-            "<Comment>" & sComment & "</Comment>" & vbLf & "<LastModified>2020-01-01 00:00:00 by: x</LastModified>" & vbLf & "</link>" & vbLf
+            "<Comment>" & sComment & "</Comment>" & vbLf & "<LastModified>2020-01-01 00:00:00 by: " & sBy & "</LastModified>" & vbLf & "</link>" & vbLf
     End Function
 
     Private Function FamilyFile(ByVal sName As String) As String
@@ -199,11 +199,13 @@ Public Class SourceTests
     <Fact>
     Public Sub MoveDownAndUpReordersTheLinks()
         Dim f1 = StartWithFamily(Source(1, "links\a.jpg", "a letter") & Source(2, "https://example.org/x", "a page"),
-                                 Link(1, 1, "first") & Link(1, 2, "second"))
+                                 Link(1, 1, "first", "Ann") & Link(1, 2, "second", "Bob"))
         Try
             Click(f1, "ToolStripMenuItem5")
             Dim sLinks As String = FamilyFile("linkpeoplesources.xml")
             Assert.True(sLinks.IndexOf("second") < sLinks.IndexOf("first"))
+            ' Each link keeps its own stamp.
+            Assert.True(sLinks.IndexOf("by: Bob") < sLinks.IndexOf("first"))
             Assert.Equal("https://example.org/x", CStr(SourceGrid(f1).Rows(0).Cells(1).Value))
             Click(f1, "ToolStripMenuItem4")
             sLinks = FamilyFile("linkpeoplesources.xml")
