@@ -84,19 +84,27 @@ Public Class SourceTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Sources tab > Add > File or URL > URL with https://example.org/census, then this button of
+    ''' the fAddSource window that opens.
+    ''' </summary>
+    Private Sub AddWebAddressThen(ByVal f1 As OBNEDOR.Form1, ByVal sButton As String)
+        OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
+        OnForm("fDialogue3Buttons", Sub(f)
+                                        CType(Member(f, "TextBox2"), TextBox).Text = "https://example.org/census"
+                                        Click(f, "Button2")
+                                    End Sub)
+        Click(f1, "btnAddSource")
+        Pump(200)
+        Click(Application.OpenForms("fAddSource"), sButton)
+        Pump(200)
+    End Sub
+
     <Fact>
     Public Sub AddSourceLinksAWebAddress()
         Dim f1 = StartWithFamily()
         Try
-            OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
-            OnForm("fDialogue3Buttons", Sub(f)
-                                            CType(Member(f, "TextBox2"), TextBox).Text = "https://example.org/census"
-                                            Click(f, "Button2")
-                                        End Sub)
-            Click(f1, "btnAddSource")
-            Pump(200)
-            Click(Application.OpenForms("fAddSource"), "btnSave")
-            Pump(200)
+            AddWebAddressThen(f1, "btnSave")
             Assert.Contains("<SourcePath>https://example.org/census</SourcePath>", FamilyFile("sources.xml"))
             Assert.Equal("https://example.org/census", CStr(SourceGrid(f1).Rows(0).Cells(1).Value))
         Finally
@@ -110,15 +118,7 @@ Public Class SourceTests
         Try
             Dim sSources As String = FamilyFile("sources.xml")
             Dim sLinks As String = FamilyFile("linkpeoplesources.xml")
-            OnForm("fAddSourceDialog", Sub(f) Click(f, "Button1"))
-            OnForm("fDialogue3Buttons", Sub(f)
-                                            CType(Member(f, "TextBox2"), TextBox).Text = "https://example.org/census"
-                                            Click(f, "Button2")
-                                        End Sub)
-            Click(f1, "btnAddSource")
-            Pump(200)
-            Click(Application.OpenForms("fAddSource"), "btnCancel")
-            Pump(200)
+            AddWebAddressThen(f1, "btnCancel")
             Assert.Equal(sSources, FamilyFile("sources.xml"))
             Assert.Equal(sLinks, FamilyFile("linkpeoplesources.xml"))
             CallMethod(f1, "DoubleClickPerson", 1, 0)
