@@ -287,13 +287,15 @@ Partial Public Class Form1
         Try
             If WindowState = FormWindowState.Maximized Then
                 ' The ratios compare the new size with the last stored size: an 800-wide base
-                ' grown to 1200 gives Xratio 1.5. Only the Normal branch stores the new size, so
-                ' the base stays at the pre-maximize size and restoring is measured against it.
+                ' grown to 1200 gives Xratio 1.5. Both branches store the new size, so restoring
+                ' is measured against the maximized size.
                 Xratio = Width / intX
                 Yratio = Height / intY
                 ResizeThem()
                 ' Divides the combo width by the same ratio, so 300 at Xratio 1.5 becomes 200.
                 ToolStripCboNames.Width = CInt(ToolStripCboNames.Width / Xratio)
+                intX = Width
+                intY = Height
             ElseIf WindowState = FormWindowState.Normal Then
                 Xratio = Width / intX
                 Yratio = Height / intY
