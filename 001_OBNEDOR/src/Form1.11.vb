@@ -169,12 +169,12 @@ Partial Public Class Form1
 					l = 1 ' set hack
 					TextBoxUUID.Undo()
 					TextBoxUUID.ReadOnly = True
-					btnSave.Enabled = False
-					btnSave.BackColor = SystemColors.Control
-					btnUndo.Enabled = False
-					btnUndo.BackColor = SystemColors.Control
-					gbChanged = False
-					gbSourceChanged = False
+					If gbChanged = False And gbSourceChanged = False Then
+						btnSave.Enabled = False
+						btnSave.BackColor = SystemColors.Control
+						btnUndo.Enabled = False
+						btnUndo.BackColor = SystemColors.Control
+					End If
 					Exit Sub
 				Else
 					GoLive()
