@@ -442,7 +442,7 @@ Partial Public Class Form1
 
                 ' Using closes the writer, so the file is written out before the handler returns.
                 Using mstrmWriter
-                    mstrmWriter.WriteLine(theRecord, False)
+                    mstrmWriter.WriteLine(theRecord)
                     theRecord = ""
                 End Using
             End If
