@@ -144,11 +144,11 @@ Partial Public Class Form1
             oWriter = My.Computer.FileSystem.OpenTextFileWriter(sReadFile, False)
 
             Using oWriter
-                oWriter.WriteLine("Group" & "," & "Name", False)
+                oWriter.WriteLine("Group" & "," & "Name")
                 For iInner = 1 To myArray.GetUpperBound(1)
                     sWrite = myArray(0, iInner) & "," & myArray(1, iInner)
                     If myArray(1, iInner) <> sRemove And myArray(1, iInner) <> "" Then
-                        oWriter.WriteLine(sWrite, True)
+                        oWriter.WriteLine(sWrite)
                     Else
                         myArray(0, iInner) = CStr(-1)
                         myArray(1, iInner) = ""
@@ -229,6 +229,7 @@ Partial Public Class Form1
                                         Else
                                             gsFamilyName = "Sample_Data"
                                             giStartPerson = 1
+                                            i = 1
                                         End If
                                     End If
 
@@ -340,18 +341,21 @@ Partial Public Class Form1
 
             If gbFailedRead = True Then
                 MsgBox("Could not load " & gsFamilyName, MsgBoxStyle.Critical, "OBNEDOR")
+                If gsFamilyName = "Sample_Data" Then Exit Sub
                 gsFamilyName = "Sample_Data"
                 lblLive.Text = "Sample Data"
                 lblLive.BackColor = Color.LightGreen
                 ToolStripCboNames.BackColor = Color.LightGreen
                 ToolStripCboNames.Text = gsFamilyName
                 StartFromScratch()
+                Exit Sub
             End If
             If gbStop = True Then
                 gbStop = False
                 giFocalRow = 0
                 giStartPerson = 0
                 StartFromScratch()
+                Exit Sub
             End If
 
 
@@ -558,7 +562,7 @@ Partial Public Class Form1
                 End If
 
                 If My.Computer.FileSystem.DirectoryExists(sRoot & "Families") Then
-                    If gsFilePath = (sRoot & "Families") Then
+                    If gsFilePath = sRoot Then
 
                     Else
                         Dim sPrompt As String
