@@ -300,9 +300,9 @@ lblNextPlaceD:
             Dim sTemp As String
             Dim iRow As Integer
             Dim j As Integer
-            ' The stub row is appended before the unsaved-changes check, so it stays in gArrPerson
-            ' even when the move below is refused.
-            If i > gArrPerson.GetUpperBound(1) Then
+            ' The stub row is appended only when there are no unsaved changes, because the move
+            ' below is refused otherwise.
+            If i > gArrPerson.GetUpperBound(1) AndAlso Not (gbChanged Or gbSourceChanged) Then
                 'Case where We have created a New Stub for a new Person
                 iRow = gArrPerson.GetUpperBound(1)
                 iRow = iRow + 1
