@@ -73,7 +73,7 @@ Partial Public Class Form1
                 DoubleClickPerson(lCurrentRow, 1)
             End If
         Catch ex As Exception
-            MsgBox(Err.Description, CType(Err.Number, MsgBoxStyle), "OBNEDOR")
+            MsgBox(Err.Description, , "OBNEDOR")
         End Try
 
     End Sub
@@ -335,9 +335,7 @@ Partial Public Class Form1
             If My.Computer.FileSystem.FileExists(sFolder & fileToDisplay) Then
                 PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
                 With PictureBox1
-                    Using stream As System.IO.Stream = System.IO.File.OpenRead(sFolder & fileToDisplay)
-                        .Image = Drawing.Image.FromStream(stream)
-                    End Using
+                    .Image = Drawing.Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(sFolder & fileToDisplay)))
                     ' Tag keeps the full path of the picture shown and is blank when the file was
                     ' not found.
                     .Tag = sFolder & fileToDisplay
@@ -452,6 +450,7 @@ Partial Public Class Form1
                 'Standard find
                 'Is anything to be found?
                 If sFind = "**" Then
+                    fcResults.Close()
                     MsgBox("Please put some text in the box")
                     Exit Sub
                 End If
@@ -538,6 +537,7 @@ Partial Public Class Form1
                 'from within Sources. This can be multiple records
                 'Is anything to be found?
                 If TextBoxFindSource.Text = "" Then
+                    fcResults.Close()
                     MsgBox("Please put something in the box.", MsgBoxStyle.Information, "OBNEDOR")
                     Exit Sub
                 End If
