@@ -424,7 +424,7 @@ Partial Public Class Form1
             My.Application.DoEvents()       '  In case the click came too soon: slow down the operation conflicts
             '
             lblNoImage.Visible = False
-            If DataGridViewSource.RowCount > 0 Then
+            If DataGridViewSource.RowCount > 0 AndAlso iCurrentRow >= 0 Then
                 sPicFile = DataGridViewSource.Rows(iCurrentRow).Cells(1).Value
                 sUploadExt = DataGridViewSource.Rows(iCurrentRow).Cells(2).Value
                 TextBoxSourceRow.Text = GetGeneralRowFromID(gArrSource, DataGridViewSource.Rows(iCurrentRow).Cells(0).Value)
@@ -438,7 +438,7 @@ Partial Public Class Form1
                 TextBoxLinkPersonSource.Text = DataGridViewSource.Rows(iCurrentRow).Cells(4).Value
                 TextBoxLinkPersonSource.Enabled = Len(sPicFile) > 0
                 '
-                If Microsoft.VisualBasic.Left(sPicFile, 5) = "links" Then
+                If Microsoft.VisualBasic.Left(sPicFile, 5) = "links" OrElse (Not System.IO.File.Exists(sPicFile) AndAlso System.IO.File.Exists(gsFamilyPath & sPicFile)) Then
                     sPicFile = gsFamilyPath & sPicFile
                 End If
                 '
