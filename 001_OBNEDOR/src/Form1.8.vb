@@ -184,6 +184,7 @@ Partial Public Class Form1
             StartFromScratch()
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Arrow
             MsgBox(Err.Description, , "OBNEDOR")
         End Try
 
@@ -211,6 +212,10 @@ Partial Public Class Form1
             If Len(newname) = 0 Then Exit Sub
             If FileNameIsOk(newname) = False Then
                 MsgBox("Only letters and numbers are allowed in the family name.", MsgBoxStyle.Exclamation, newname)
+                Exit Sub
+            End If
+            If CheckFamilyNames(newname) = True Then
+                MsgBox("This family name is already in use.", MsgBoxStyle.Exclamation, newname)
                 Exit Sub
             End If
             DestroyEmptyLock()
@@ -493,6 +498,10 @@ Partial Public Class Form1
 
         Catch ex As Exception
             MsgBox(Err.Description)
+        Finally
+            ProgressBar1.Visible = False
+            btnStop.Visible = False
+            Me.Cursor = Cursors.Arrow
         End Try
     End Sub
 
