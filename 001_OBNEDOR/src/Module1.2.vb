@@ -561,6 +561,7 @@ Partial Module Module1
                 FileClose(8)
                 Exit Function
             Else
+                FileClose(8)
                 MsgBox(Err.Description, , Err.Number)
             End If
 
@@ -597,6 +598,7 @@ Partial Module Module1
             End If
 
         Catch ex As Exception
+            FileClose(6)
             MsgBox(Err.Description)
         End Try
 
