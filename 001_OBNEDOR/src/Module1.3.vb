@@ -419,7 +419,7 @@ Partial Module Module1
             Dim iRow As Integer = GetPersonRowFromID(sMeID)
             ' Both slots stay unset unless the returned row is above 0.
             If iRow > 0 Then
-                tmp(0) = gArrPerson(giMaxRecords, iRow)
+                tmp(0) = gArrPerson(10, iRow)
                 tmp(1) = gArrPerson(11, iRow)
             End If
             Return tmp
@@ -435,7 +435,7 @@ Partial Module Module1
             For iLoop = 0 To gArrPerson.GetUpperBound(1)
                 ' Matches a person whose either parent column holds sParentID; each match adds
                 ' that person's ID (row 0) and sex (row 6).
-                If gArrPerson(giMaxRecords, iLoop) = sParentID Or gArrPerson(11, iLoop) = sParentID Then
+                If gArrPerson(10, iLoop) = sParentID Or gArrPerson(11, iLoop) = sParentID Then
                     iUpper = tmp.GetUpperBound(1)
                     tmp(0, iUpper) = gArrPerson(0, iLoop)
                     tmp(1, iUpper) = gArrPerson(6, iLoop)
@@ -513,7 +513,7 @@ Partial Module Module1
                                 tmp(0, iIndex) = pArray(iParents)
                                 tmp(1, iIndex) = 0
                                 tmp(2, iIndex) = iYloop - 1
-                                ' Slot 0 comes from row giMaxRecords and is stored as "M"; slot 1
+                                ' Slot 0 comes from row 10 and is stored as "M"; slot 1
                                 ' comes from row 11 and is stored as "F".
                                 If iParents = 0 Then
                                     tmp(3, iIndex) = "M"
