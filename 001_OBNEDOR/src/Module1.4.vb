@@ -137,6 +137,7 @@ Partial Module Module1
                 ' twice.
                 Array.Sort(sOtherInclude)
                 ReDim li(0)
+                strOld = ""
                 For m = 0 To sOtherInclude.GetUpperBound(0)
                     If strOld <> sOtherInclude(m) Then
                         strOld = sOtherInclude(m)
