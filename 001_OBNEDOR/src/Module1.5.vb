@@ -18,10 +18,10 @@ Partial Module Module1
             ' Index 0 of the record dimension is skipped here, as in every save loop.
             For j = 1 To gArrPerson.GetUpperBound(1)
                 isame = gArrPerson(UUIDcol, j)
-                ' Each pair is compared once and every matching pair is reported. Two people whose
-                ' UUID is empty also count as duplicates.
+                ' Each pair is compared once and every matching pair is reported. An empty UUID
+                ' is not compared with others.
                 For i = j + 1 To gArrPerson.GetUpperBound(1)
-                    If gArrPerson(UUIDcol, i) = isame Then
+                    If isame <> "" AndAlso gArrPerson(UUIDcol, i) = isame Then
                         CheckNotDuplicateUUID = False
                         ' Columns 4 and 2 are GivenNames and FamilyName in the people field table.
                         MsgBox(gArrPerson(4, j) & " " & gArrPerson(2, j) & " and " & gArrPerson(4, i) & " " & gArrPerson(2, i) & _
