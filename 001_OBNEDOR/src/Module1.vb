@@ -290,9 +290,11 @@ Public Sub ReadArray()
 
                                 My.Application.DoEvents()    'allow it to process
                                 If gbStop Then
-                                    ' Stopping here also skips the trim, the XML save, the file
-                                    ' move and MakeGarrID2. The Finally block still hides the bar
-                                    ' and clears gbStop.
+                                    ' Stopping here trims the array and rebuilds the map, but skips
+                                    ' the XML save and the file move. The Finally block still hides
+                                    ' the bar and clears gbStop.
+                                    ReDim Preserve gArrPerson(18, i - 1)
+                                    MakeGarrID2()
                                     Exit Sub
                                 End If
                             End If
@@ -301,10 +303,10 @@ Public Sub ReadArray()
 
                     'now resize the array to just hold the data (no blank rows)
                     ReDim Preserve gArrPerson(18, i - 1)
-                End If
 
-                SavePersonXML()            'save the array to the people.xml file
-                MoveAfterConversionToXML("person.xyt")
+                    SavePersonXML()            'save the array to the people.xml file
+                    MoveAfterConversionToXML("person.xyt")
+                End If
             End If      'we don't need to read xml for people.xml
 
             ' Must run after the people array reaches its final shape, because the map stores row
@@ -621,8 +623,9 @@ Sub ReadPersonXML()
                     End If
                     My.Application.DoEvents()    'allow it to process
                     If gbStop Then
-                        ' Leaves gArrPerson at full size and gbStop set. ReadArray then carries on
-                        ' with gbUseXML True.
+                        ' Trims gArrPerson to the rows read and leaves gbStop set. ReadArray then
+                        ' carries on with gbUseXML True.
+                        ReDim Preserve gArrPerson(18, i - 1)
                         Exit Sub
                     End If
                 End If
@@ -654,9 +657,10 @@ Public Sub MakeAltFamilyDictionary()
         dictAltFamilyRowFromUUID.Clear()
         Try
             For i = 1 To gArrPersonAltFamily.GetUpperBound(1)
-                ' Add throws on a duplicate or Nothing UUID. The error is swallowed and the build
-                ' stops there, keeping only the earlier rows.
-                dictAltFamilyRowFromUUID.Add(gArrPersonAltFamily(16, i), i)
+                ' A row with no UUID is skipped, and for a duplicate UUID the earlier row is kept.
+                If gArrPersonAltFamily(16, i) IsNot Nothing AndAlso Not dictAltFamilyRowFromUUID.ContainsKey(gArrPersonAltFamily(16, i)) Then
+                    dictAltFamilyRowFromUUID.Add(gArrPersonAltFamily(16, i), i)
+                End If
             Next i
 
         Catch ex As Exception
