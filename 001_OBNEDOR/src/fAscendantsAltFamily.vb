@@ -309,7 +309,7 @@ Public Class fAscendantsAltFamily
                     Lab20.BackColor = Color.LightBlue
                 Case "F"
                     Lab20.BackColor = Color.LightPink
-                Case "U"
+                Case Else
                     Lab20.BackColor = Color.LightGray
             End Select
             Label1.BackColor = Color.Yellow
@@ -325,11 +325,6 @@ Public Class fAscendantsAltFamily
             GetSpouseAscendantView(iRow)
 
 
-            If iChildrenCount > 0 Then
-                Text = gsFamilyName & " comparing " & gsFamilyNameAltFamily & " | " & gArrPerson(4, iRow) & " | " & gArrPerson(2, iRow) & " - Children and Ancestors"
-            Else
-                Text = gsFamilyName & " comparing " & gsFamilyNameAltFamily & " | " & gArrPerson(4, iRow) & " " & gArrPerson(2, iRow) & " - Ancestors"
-            End If
             'Find the children rows and capture the array 
 
             iPersonID = gArrPerson(0, iRow)
@@ -346,6 +341,12 @@ Public Class fAscendantsAltFamily
                     ReDim Preserve iRowPersons(iChildrenCount)
                 End If
             Next
+
+            If iChildrenCount > 0 Then
+                Text = gsFamilyName & " comparing " & gsFamilyNameAltFamily & " | " & gArrPerson(4, iRow) & " | " & gArrPerson(2, iRow) & " - Children and Ancestors"
+            Else
+                Text = gsFamilyName & " comparing " & gsFamilyNameAltFamily & " | " & gArrPerson(4, iRow) & " " & gArrPerson(2, iRow) & " - Ancestors"
+            End If
 
 
             'Define the children list if any
@@ -746,18 +747,20 @@ Public Class fAscendantsAltFamily
 
     Private Sub Lab20Notes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Lab20Notes.Click
         Try
-            Dim fNotesV2 As New fNotes
+            Using fNotesV2 As New fNotes
             fNotesV2.MdiParent = MdiParent
             ' The full notes are read from giFocalRow, so it must equal the row currently shown.
             fNotesV2.TextBox1.Text = gArrPerson(14, giFocalRow)
             fNotesV2.StartPosition = FormStartPosition.CenterScreen
             fNotesV2.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(Err.Description)
         End Try
     End Sub
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
+        giFocalRow = CInt(Button2.Tag)
         SeeAscendants(CInt(Button2.Tag))
     End Sub
 
@@ -774,6 +777,10 @@ Public Class fAscendantsAltFamily
             If Err.Number = 91 Then Exit Sub 'Clicked in a meaningless line
             MsgBox(Err.Description, MsgBoxStyle.Information)
         End Try
+    End Sub
+
+    Private Sub fAscendantsAltFamily_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If dpi IsNot Nothing Then dpi.Dispose()
     End Sub
 
 End Class
