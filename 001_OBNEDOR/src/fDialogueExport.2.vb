@@ -360,6 +360,7 @@ endFunction:
             p = 0
             If iID > 0 Then
                 p = GetPersonRowFromID(iID)
+                If p = 0 Then Return sTitle
 
                 sTitle = sTitle & gArrPerson(4, p) & " " & gArrPerson(2, p)
                 ' The years are added straight after "b" and "d" with no separator, which gives
