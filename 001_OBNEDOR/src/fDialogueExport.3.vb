@@ -236,6 +236,12 @@ Partial Public Class fDialogueExport
             sCleanName = Replace(sTitleDate, ":", " ")
             sCleanName = Replace(sCleanName, "/", "-")
             sCleanName = Replace(sCleanName, "\", "-")
+            sCleanName = Replace(sCleanName, """", "'")
+            sCleanName = Replace(sCleanName, "?", " ")
+            sCleanName = Replace(sCleanName, "*", " ")
+            sCleanName = Replace(sCleanName, "<", "(")
+            sCleanName = Replace(sCleanName, ">", ")")
+            sCleanName = Replace(sCleanName, "|", "-")
 
             Dim sSavePath As String
             ' The space before sHTM is always in the name. A title "Name 1/2/1980" with template
