@@ -100,6 +100,9 @@ Partial Public Class fDialogueExport
             sAll = Replace(sAll, "\", "/")
 
             sTitle = Replace(Replace(Replace(sTitle, ":", " "), "/", "-"), "\", "-")
+            For Each c As Char In Path.GetInvalidFileNameChars()
+                sTitle = sTitle.Replace(c, "-"c)
+            Next
             ' The file name is title, a space, then the template name. False overwrites an
             ' existing file with the same name.
             Dim sFile As String = gsFamilyPath & "my_files\" & sTitle & " " & sHTM
