@@ -554,6 +554,7 @@ Partial Public Class fDialogueExport
             Me.Cursor = Cursors.Arrow
             Exit Sub
         Catch ex As Exception
+            Me.Cursor = Cursors.Arrow
             MsgBox(Err.Description)
         End Try
     End Sub
