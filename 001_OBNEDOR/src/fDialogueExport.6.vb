@@ -164,8 +164,8 @@ Partial Public Class fDialogueExport
             sLineColor2 = "(" & btnColorMale.BackColor.R & ", " & btnColorMale.BackColor.G & ", " & btnColorMale.BackColor.B & ")"
             sFontColor = "(" & btnColorChild1.BackColor.R & ", " & btnColorChild1.BackColor.G & ", " & btnColorChild1.BackColor.B & ")"
             ' Unlike the other inputs, this has no default for empty text. An empty or non-numeric
-            ' entry throws, and the export ends in the Catch.
-            nIDCluster = ComboBoxIDClusterSize.Text
+            ' entry leaves it at 0.
+            If IsNumeric(ComboBoxIDClusterSize.Text) Then nIDCluster = ComboBoxIDClusterSize.Text
             sContent = "(" & lblIDCluster.ForeColor.R & ", " & lblIDCluster.ForeColor.G & ", " & lblIDCluster.ForeColor.B & ")"
 
             style = style & "<style>" & vbCrLf
@@ -352,8 +352,12 @@ Partial Public Class fDialogueExport
             '***html header
             sTitle = getTitleFromID(aPath(1, 1))
 
-            ' The title becomes the file name below, so path separators and colons are replaced.
+            ' The title becomes the file name below, so path separators, colons and other characters
+            ' not allowed in file names are replaced.
             sTitle = Replace(Replace(Replace(sTitle, ":", " "), "/", "-"), "\", "-")
+            For Each cBad As Char In Path.GetInvalidFileNameChars()
+                sTitle = sTitle.Replace(cBad, "-"c)
+            Next
 
             'use these below for header and separate the style part
             htmlout = "<!DOCTYPE HTML>" & "<html>" & "<head>" _
