@@ -37,6 +37,7 @@ Partial Public Class fDialogueExport
     Private Sub IndicateButton()
         lblPoint.Visible = False
         chkLandscape.Checked = False
+        If Not IsNumeric(TextBoxHeight.Text) OrElse Not IsNumeric(TextBoxWidth.Text) Then Exit Sub
         Select Case TextBoxHeight.Text
             Case 148
                 If TextBoxWidth.Text = 210 Then
