@@ -25,8 +25,8 @@ Public Class fclsChildAddMarriage
                 End If
             End If
             
-            ' This branch follows TextBoxSpouseID, not the check boxes.
-            If TextBoxSpouseID.Text = "" Then 'New partner
+            ' This branch follows the check boxes, not TextBoxSpouseID.
+            If CheckBox1.Checked = True Then 'New partner
                 If Len(TextBoxForename.Text) = 0 Or Len(TextBoxSurname.Text) = 0 Then
                     MsgBox("Please show at least one given name and one family name.", MsgBoxStyle.OkOnly, "OBNEDOR")
                     Exit Sub
@@ -55,6 +55,7 @@ Public Class fclsChildAddMarriage
                     End If
                 Else
                     MsgBox("Please indicate the sex of this new person.", MsgBoxStyle.OkOnly, "OBNEDOR")
+                    Exit Sub
                 End If
             Else 'Existing person
                 iSpouse = CInt(TextBoxSpouseID.Text)
