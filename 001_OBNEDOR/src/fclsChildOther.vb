@@ -33,7 +33,7 @@ Public Class fclsChildOther
     End Sub
 
 
-    Private Sub TextBoxOtherLeftNotes_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxOtherLeftNotes.TextChanged
+    Private Sub TextBoxOtherLeftNotes_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxOtherLeftNotes.TextChanged, TextBoxOtherRightNotes.TextChanged
         ' Rewritten on every keystroke, so it holds the last edit time, not the save time.
         TextBoxLastModified.Text = Format(Now, "yyyy-MM-dd HH:mm:ss") & " by: " & gsMarkBy
         btnSave.Enabled = True
