@@ -55,7 +55,7 @@ Public Class frmCheckConnections
             'People without parents
             If Me.RadioButton1.Checked Then
                 frm.Text = "People Without Parents"
-                ReDim arr(150000)
+                ReDim arr(gArrPerson.GetUpperBound(1))
 
                 For i = 1 To gArrPerson.GetUpperBound(1)
                     ' Column 10 holds the father ID and column 11 the mother ID. A person is
@@ -83,7 +83,7 @@ Public Class frmCheckConnections
 
                 Dim rChk As Integer
 
-                ReDim arr(150000)
+                ReDim arr(gArrPerson.GetUpperBound(1))
                 Form1.ProgressBar1.Visible = True
                 Form1.btnStop.Visible = True
                 Dim iPersonMaxChecks = gArrPerson.GetUpperBound(1)
@@ -98,7 +98,12 @@ Public Class frmCheckConnections
                     ' Lets the Stop button and repaints be handled. gbStop is read right after,
                     ' and Exit Sub then skips filling the grid and closing this dialog.
                     My.Application.DoEvents()
-                    If gbStop Then Exit Sub
+                    If gbStop Then
+                        Form1.ProgressBar1.Visible = False
+                        Form1.btnStop.Visible = False
+                        frm.Close()
+                        Exit Sub
+                    End If
 
 
                     ' Any recorded parent counts as a connection. The cheap parent test runs
@@ -455,7 +460,9 @@ Public Class frmCheckConnections
 
                 Case RadioButton2.Checked
                     sResult = CheckAllIDsExist()
-                    If sResult = "" Then
+                    If gbStop Then
+                        MsgBox("The check was stopped before all records were checked." & vbCrLf & vbCrLf & sResult)
+                    ElseIf sResult = "" Then
                         MsgBox("Congratulations, all your connected IDs exist.")
                     Else
                         MsgBox(sResult)
