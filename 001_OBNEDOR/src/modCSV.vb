@@ -63,7 +63,7 @@ Module modCSV
                                 sDataRecord = sDataRecord & """" & _
                                 Replace(gArrPerson(lCol, lRow), strBlock2, strBlock1, 1, -1, CompareMethod.Binary) & ""","
                             Else
-                                sDataRecord = sDataRecord & """"""
+                                sDataRecord = sDataRecord & """"","
                             End If
                             lCol += 1
                         Loop Until lCol = 18
@@ -77,7 +77,9 @@ Module modCSV
                     sDataRecord = "" ' clear it
                     ' Progress is the share of rows done, e.g. Maximum 100, row 50 of 200 gives
                     ' 25.
-                    Form1.ProgressBar1.Value = Form1.ProgressBar1.Maximum * lRow / lFamilySize
+                    If lFamilySize > 0 Then
+                        Form1.ProgressBar1.Value = Form1.ProgressBar1.Maximum * lRow / lFamilySize
+                    End If
                     My.Application.DoEvents()
                 Next
                 oFileObject.Close()
@@ -234,6 +236,7 @@ Module modCSV
                 ' gArrPerson.
                 lPersonRow = GetPersonRowFromID(strKinship(0, lRow))
                 sName = CStr(gArrPerson(4, lPersonRow) & " " & gArrPerson(2, lPersonRow))
+                sName = Replace(sName, """", """""")
                 lCol = 0
                 ' Kinship columns 0 to 2 fill the ID, X and Y fields of the header.
                 Do 'X.Y.ID
@@ -256,11 +259,11 @@ Module modCSV
                             ""","
 
                 'Family name
-                sDataRecord = sDataRecord & """" & gArrPerson(2, lPersonRow) & _
+                sDataRecord = sDataRecord & """" & Replace(gArrPerson(2, lPersonRow), """", """""") & _
                             ""","
 
                 'Given Name
-                sDataRecord = sDataRecord & """" & gArrPerson(4, lPersonRow) & _
+                sDataRecord = sDataRecord & """" & Replace(gArrPerson(4, lPersonRow), """", """""") & _
                         ""","
 
                 ' X and Y (kinship columns 1 and 2) must convert with CInt for the relationship
@@ -272,7 +275,7 @@ Module modCSV
             ' existing list.csv untouched.
             oFileObject = My.Computer.FileSystem.OpenTextFileWriter(sFileAddress, False)
             Using oFileObject
-                oFileObject.WriteLine(sDataRecord, False)
+                oFileObject.WriteLine(sDataRecord)
                 oFileObject.Close()
             End Using
             Process.Start("file:///" & sFileAddress)
