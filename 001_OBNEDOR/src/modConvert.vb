@@ -11,6 +11,8 @@ Module ModConvert
                 Dim nextField As String
                 Dim sNotes As String = ""
                 Dim sOtherNames As String = ""
+                'create array of correct size
+                ReDim gArrPerson(18, 0)
                 'parse the file and copy it into the array
                 Do While Not parser.EndOfData
                     Try
@@ -18,8 +20,8 @@ Module ModConvert
                         iCol = 0
                         For Each nextField In currentRow
                             sOtherNames = nextField
-                            ' Columns are filled by position, so gArrPerson must already have at
-                            ' least 19 columns; ReDim Preserve can only grow the row dimension.
+                            ' Columns are filled by position into the 19 columns set up before the
+                            ' loop; ReDim Preserve can only grow the row dimension.
                             gArrPerson(iCol, iRow) = sOtherNames
                             iCol = iCol + 1
                         Next
@@ -204,7 +206,7 @@ Module ModConvert
 
                                         sNewFilename = Mid(sFilename, 7)
 
-                                        If My.Computer.FileSystem.FileExists(sFilename) Then
+                                        If My.Computer.FileSystem.FileExists(gsFilePath & sFilename) Then
                                             My.Computer.FileSystem.CopyFile(gsFilePath & "links\" & sNewFilename, gsFilePath & "families\" & sStr & "\links\" & sNewFilename)
                                             ' Paths are stored relative to the family folder as
                                             ' "links\name".
