@@ -280,7 +280,7 @@ Public Class fAscendants
             Select Case gArrPerson(6, iRow)
                 Case "M" : Lab20.BackColor = Color.LightBlue '  MALE
                 Case "F" : Lab20.BackColor = Color.LightPink ' FEMALE
-                Case "U" : Lab20.BackColor = Color.LightGray 'UNKNOWN, or student etc.
+                Case Else : Lab20.BackColor = Color.LightGray 'UNKNOWN, or student etc.
             End Select
 
             Label1.BackColor = Color.Yellow
@@ -671,12 +671,13 @@ Public Class fAscendants
     Private Sub Lab20Notes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Lab20Notes.Click
         Try
 
-            Dim fNotes As New fNotes
+            Using fNotes As New fNotes
             fNotes.MdiParent = MdiParent
             ' The full text comes from the row held in giFocalRow.
             fNotes.TextBox1.Text = gArrPerson(14, giFocalRow)
             fNotes.StartPosition = FormStartPosition.CenterScreen
             fNotes.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(Err.Description)
 
@@ -713,5 +714,8 @@ Public Class fAscendants
                 MsgBox(Err.Description, MsgBoxStyle.Information)
             End If
         End Try
+    End Sub
+    Private Sub fAscendants_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If dpi IsNot Nothing Then dpi.Dispose()
     End Sub
 End Class
