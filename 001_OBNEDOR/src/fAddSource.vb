@@ -87,8 +87,8 @@ Public Class fAddSource
                 Exit Sub
             End If
 
-            ' Relative links paths are resolved against the family folder before copying.
-            If Microsoft.VisualBasic.Left(sSourcePath, 5) = "links" Then
+            ' Paths relative to the family folder are resolved against it before copying.
+            If Microsoft.VisualBasic.Left(sSourcePath, 5) = "links" OrElse (Not System.IO.File.Exists(sSourcePath) AndAlso System.IO.File.Exists(gsFamilyPath & sSourcePath)) Then
                 sSourcePath = gsFamilyPath & sSourcePath
             End If
             ' The default picture is links\ plus the focal name plus the source's extension; focal
