@@ -636,11 +636,11 @@ Partial Module Module1
         Dim m As Int32
         Dim iUUIDCol As Int32
         Try
-            ' Column 16 holds the UUID. Row 0 is not checked.
+            ' Column 16 holds the UUID. Row 0 and the person on screen (giFocalRow) are not checked.
             iUUIDCol = 16
             CheckNotDuplicateUUIDThis = True
             For m = 1 To gArrPerson.GetUpperBound(1)
-                If gArrPerson(iUUIDCol, m) = sUUID Then
+                If m <> giFocalRow And gArrPerson(iUUIDCol, m) = sUUID Then
                     CheckNotDuplicateUUIDThis = False
                     ' A message is shown for every row that matches, not just the first one.
                     MsgBox(gArrPerson(4, m) & " " & gArrPerson(2, m) & " (ID " & gArrPerson(0, m) & ") already has this UUID" & vbCrLf & _
