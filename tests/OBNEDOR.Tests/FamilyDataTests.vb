@@ -86,11 +86,12 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
-            ' Tom's daughter Ann, her mother not known, and Alice, who is no kin.
+            ' Tom's daughter Ann, her mother not known, Ann's son Ben, and Alice, who is no kin.
             Dim p = CType(Global_("gArrPerson"), String(,))
-            ReDim Preserve p(18, 5)
+            ReDim Preserve p(18, 6)
             p(0, 4) = "4" : p(2, 4) = "Smith" : p(4, 4) = "Ann" : p(6, 4) = "F" : p(10, 4) = "3" : p(11, 4) = ""
             p(0, 5) = "5" : p(2, 5) = "Jones" : p(4, 5) = "Alice" : p(6, 5) = "F" : p(10, 5) = "" : p(11, 5) = ""
+            p(0, 6) = "6" : p(2, 6) = "Brown" : p(4, 6) = "Ben" : p(6, 6) = "M" : p(10, 6) = "" : p(11, 6) = "4"
             SetGlobal("gArrPerson", p)
             CallMethod("Module1", "SavePersonXML")
             For Each kv In {New KeyValuePair(Of String, Integer)("AnnsLine", 4), New KeyValuePair(Of String, Integer)("JohnsLine", 1)}
@@ -101,7 +102,7 @@ Public Class FamilyDataTests
                 Click(f1, "ToolStripMenuNewCopy")
                 Pump(200)
                 Assert.Equal(kv.Key, CStr(Global_("gsFamilyName")))
-                Assert.Equal({"Ann", "John", "Mary", "Tom"}, GivenNames())
+                Assert.Equal({"Ann", "Ben", "John", "Mary", "Tom"}, GivenNames())
             Next
             Assert.Contains("<MaleID>1</MaleID>", File.ReadAllText(FamilyFile("AnnsLine", "marriages.xml")))
         Finally

@@ -64,6 +64,19 @@ Public Class FamilyEditTests
             Assert.Equal("2", marriage.SelectSingleNode("FemaleID").InnerText)
             Assert.Equal("1925", marriage.SelectSingleNode("DateOfMarriage").InnerText)
             Assert.Equal("1970", sFocalDOD) 'the focal person's date of death, not the place
+
+            ' From Mary's screen, John picked first, then a new partner chosen instead: Bill is the husband.
+            CallMethod(f1, "DoubleClickPerson", 2, 0)
+            OnForm("fclsChildAddMarriage", Sub(f)
+                                               Dim cbo = CType(Member(f, "ComboBoxSpouseID"), ComboBox)
+                                               cbo.SelectedIndex = cbo.FindString("Smith")
+                                               CType(Member(f, "CheckBox1"), CheckBox).Checked = True
+                                               SetText(f, "TextBoxForename", "Bill")
+                                               SetText(f, "TextBoxSurname", "Green")
+                                               Click(f, "btnSave")
+                                           End Sub)
+            Click(f1, "btnSpouse")
+            Assert.Equal("3,2", Couple(FamilyXml("marriages.xml").SelectNodes("//marriage")(1)))
         Finally
             CloseAll()
         End Try
@@ -86,12 +99,15 @@ Public Class FamilyEditTests
             Assert.Equal("Neighbour", assoc.SelectSingleNode("Notes").InnerText)
             ' Read back and edited in fclsChildOther: LastModified stays the stamp, not the right-hand notes.
             CallMethod("Module1", "ReadOtherXML")
+            Dim bSaveOffered As Boolean
             OnForm("fclsChildOther", Sub(f)
-                                         SetText(f, "TextBoxOtherLeftNotes", "Neighbour and friend")
                                          SetText(f, "TextBoxOtherRightNotes", "right-hand note")
+                                         bSaveOffered = CType(Member(f, "btnSave"), Button).Enabled
+                                         SetText(f, "TextBoxOtherLeftNotes", "Neighbour and friend")
                                          Click(f, "btnSave")
                                      End Sub)
             CallMethod(f1, "SeeOther", 1)
+            Assert.True(bSaveOffered)
             assoc = FamilyXml("associations.xml").SelectSingleNode("//association")
             Assert.Equal("Neighbour and friend", assoc.SelectSingleNode("Notes").InnerText)
             Assert.Contains(" by: ", assoc.SelectSingleNode("LastModified").InnerText)

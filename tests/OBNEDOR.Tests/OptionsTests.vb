@@ -106,11 +106,11 @@ Public Class OptionsTests
     Public Sub MarkEditsWithIsSavedAndReadAtTheNextStart()
         Dim f1 = StartForm1()
         Try
-            AnswerInputBox("Ann Tester")
+            AnswerInputBox("Ann {Tester}")
             Click(f1, "MarkEditsByToolStripMenuItem")
             CloseAll()
             StartForm1(False)
-            Assert.Equal("Ann Tester", CStr(Global_("gsMarkBy")))
+            Assert.Equal("Ann {Tester}", CStr(Global_("gsMarkBy")))
         Finally
             CloseAll()
         End Try

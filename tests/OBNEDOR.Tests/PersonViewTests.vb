@@ -200,6 +200,17 @@ Public Class PersonViewTests
             Assert.Equal(sBob, tUUID.Text)
             Assert.False(CBool(Global_("gbChanged")))
             Assert.Equal(sBob, Person(16, BOB))
+
+            ' An edit made before the refused UUID can still be saved after the box is left.
+            Box(f1, "TextBoxWhereBorn").Text = "Leeds"
+            Answer("OK")
+            Click(f1, "btnEditUUID")
+            tUUID.SelectAll()
+            tUUID.SelectedText = Person(16, 4)
+            CallMethod(f1, "TextBoxUUID_Leave", tUUID, EventArgs.Empty)
+            Click(f1, "btnSave")
+            Assert.Contains("<PlaceOfBirth>Leeds</PlaceOfBirth>", File.ReadAllText(FamilyFolder() & "people.xml"))
+            Assert.Equal(sBob, Person(16, BOB))
         Finally
             CloseAll()
         End Try
