@@ -283,7 +283,7 @@ Partial Public Class Form1
             ' Keeps the old path, because the globals are pointed at Sample_Data and that family
             ' is loaded before anything is deleted. DoEvents lets the display settle before the
             ' folder goes.
-            Dim gsDelFamilyPath As String = gsFamilyPath
+            Dim sDelFamilyPath As String = gsFamilyPath
             gsFamilyName = "Sample_Data"
             gsFamilyPath = gsFilePath & "families\" & gsFamilyName & "\"
             giFocalRow = -1
@@ -297,7 +297,7 @@ Partial Public Class Form1
 
             ' Removes the folder and everything in it. The earlier LoadFamilyNames still listed
             ' it, so the list is loaded again afterwards.
-            My.Computer.FileSystem.DeleteDirectory(gsDelFamilyPath, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            My.Computer.FileSystem.DeleteDirectory(sDelFamilyPath, FileIO.DeleteDirectoryOption.DeleteAllContents)
 
             LoadFamilyNames()
         Catch ex As Exception

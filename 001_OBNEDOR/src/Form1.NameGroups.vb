@@ -152,7 +152,7 @@ Partial Public Class Form1
 		End Try
 	End Sub
 
-	Private l As Integer  ' hack to prevent being called multiple times
+	Private miSkipUUIDChange As Integer  ' 1 while the TextChanged that Undo raises is to be skipped
 
 	Private Sub TextBoxUUID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxUUID.TextChanged
 
@@ -161,12 +161,12 @@ Partial Public Class Form1
 				Exit Sub
 			End If
 
-			If l = 1 Then
-				l = 0
+			If miSkipUUIDChange = 1 Then
+				miSkipUUIDChange = 0
 				Exit Sub
 			Else
 				If CheckNotDuplicateUUIDThis(TextBoxUUID.Text) = False Then
-					l = 1 ' set hack
+					miSkipUUIDChange = 1
 					TextBoxUUID.Undo()
 					TextBoxUUID.ReadOnly = True
 					If gbChanged = False And gbSourceChanged = False Then

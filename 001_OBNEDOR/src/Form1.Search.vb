@@ -426,7 +426,7 @@ Partial Public Class Form1
             End If
             ' Slot 0 is left unset and hits are appended from index 1. new_count ends as the last
             ' used index, or 0 when nothing matched, in which case no rows are added below.
-            Dim gbFound(0) As String
+            Dim arrFoundRows(0) As String
             fcResults = New fclsChildFind
             fcResults.Show()
             ' Tag records the row that was current when the search ran.
@@ -463,11 +463,11 @@ Partial Public Class Form1
                     If gArrPerson(4, r) & " " & gArrPerson(2, r) & " " & gArrPerson(3, r) & " " & gArrPerson(7, r) & " " & gArrPerson(9, r) & " " & gArrPerson(13, r) & " " & gArrPerson(5, r) & " " & gArrPerson(12, r) & " " & gArrPerson(14, r) & " " & gArrPerson(15, r) & " " & gArrPerson(16, r) Like sFind Then
 
                         'need to check it is NOT already in the list
-                        new_count = gbFound.GetUpperBound(0) + 1
+                        new_count = arrFoundRows.GetUpperBound(0) + 1
                         ' Duplicates are allowed to pile up here; they are dropped when the grid
                         ' is filled.
-                        ReDim Preserve gbFound(new_count)
-                        gbFound(new_count) = CStr(r)
+                        ReDim Preserve arrFoundRows(new_count)
+                        arrFoundRows(new_count) = CStr(r)
 
                     End If
                 Next r
@@ -486,9 +486,9 @@ Partial Public Class Form1
                                 ' a space can still match at the end of the field.
                                 If InStr(gArrPerson(4, c) & " ", garrNamesGiven(1, r), CompareMethod.Text) <> 0 Then
                                     'need to check it is NOT already in the list
-                                    new_count = gbFound.GetUpperBound(0) + 1
-                                    ReDim Preserve gbFound(new_count)
-                                    gbFound(new_count) = CStr(c)
+                                    new_count = arrFoundRows.GetUpperBound(0) + 1
+                                    ReDim Preserve arrFoundRows(new_count)
+                                    arrFoundRows(new_count) = CStr(c)
                                 End If
                             Next c
                         End If
@@ -504,9 +504,9 @@ Partial Public Class Form1
                             For c = 1 To gArrPerson.GetUpperBound(1)
                                 If InStr(gArrPerson(2, c) & " ", garrNamesFamily(1, r), CompareMethod.Text) <> 0 Then
                                     'need to check it is NOT already in the list
-                                    new_count = gbFound.GetUpperBound(0) + 1
-                                    ReDim Preserve gbFound(new_count)
-                                    gbFound(new_count) = CStr(c)
+                                    new_count = arrFoundRows.GetUpperBound(0) + 1
+                                    ReDim Preserve arrFoundRows(new_count)
+                                    arrFoundRows(new_count) = CStr(c)
                                 End If
                             Next c
                         End If
@@ -523,9 +523,9 @@ Partial Public Class Form1
                             For c = 1 To gArrPerson.GetUpperBound(1)
                                 If InStr(gArrPerson(5, c) & " " & gArrPerson(12, c) & " ", garrNamesPlace(1, r), CompareMethod.Text) <> 0 Then
                                     'need to check it is NOT already in the list
-                                    new_count = gbFound.GetUpperBound(0) + 1
-                                    ReDim Preserve gbFound(new_count)
-                                    gbFound(new_count) = CStr(c)
+                                    new_count = arrFoundRows.GetUpperBound(0) + 1
+                                    ReDim Preserve arrFoundRows(new_count)
+                                    arrFoundRows(new_count) = CStr(c)
                                 End If
                             Next c
                         End If
@@ -550,9 +550,9 @@ Partial Public Class Form1
                     ' up.
                     If gArrLinkPersonSource(1, j) = gArrSource(0, CInt(TextBoxSourceRow.Text)) Then
                         r = GetPersonRowFromID(gArrLinkPersonSource(0, j))
-                        new_count = gbFound.GetUpperBound(0) + 1
-                        ReDim Preserve gbFound(new_count)
-                        gbFound(new_count) = CStr(r)
+                        new_count = arrFoundRows.GetUpperBound(0) + 1
+                        ReDim Preserve arrFoundRows(new_count)
+                        arrFoundRows(new_count) = CStr(r)
                     End If
                 Next j
             ElseIf sender.ToString = "System.Windows.Forms.Button, Text: " & btnSeeOthersLinkedToSource.Text Then
@@ -562,9 +562,9 @@ Partial Public Class Form1
                 For j = 1 To gArrLinkPersonSource.GetUpperBound(1)
                     If gArrLinkPersonSource(1, j) = gArrSource(0, CInt(TextBoxSourceRow.Text)) Then
                         r = GetPersonRowFromID(gArrLinkPersonSource(0, j))
-                        new_count = gbFound.GetUpperBound(0) + 1
-                        ReDim Preserve gbFound(new_count)
-                        gbFound(new_count) = CStr(r)
+                        new_count = arrFoundRows.GetUpperBound(0) + 1
+                        ReDim Preserve arrFoundRows(new_count)
+                        arrFoundRows(new_count) = CStr(r)
                     End If
                 Next j
             Else
@@ -578,9 +578,9 @@ Partial Public Class Form1
                 For j = 1 To gArrLinkPersonSource.GetUpperBound(1)
                     If gArrLinkPersonSource(1, j) = sender.ToString Then
                         r = GetPersonRowFromID(gArrLinkPersonSource(0, j))
-                        new_count = gbFound.GetUpperBound(0) + 1
-                        ReDim Preserve gbFound(new_count)
-                        gbFound(new_count) = CStr(r)
+                        new_count = arrFoundRows.GetUpperBound(0) + 1
+                        ReDim Preserve arrFoundRows(new_count)
+                        arrFoundRows(new_count) = CStr(r)
                     End If
                 Next j
             End If
@@ -592,11 +592,11 @@ Partial Public Class Form1
             JustFound = 0
             For z = 1 To new_count
                 'z is to_find
-                j = CInt(gbFound(z))
+                j = CInt(arrFoundRows(z))
                 'r is found
                 NewFind = True
                 For r = 0 To z - 1
-                    If j = gbFound(r) Then
+                    If j = arrFoundRows(r) Then
                         NewFind = False
                         Exit For
                     End If

@@ -13,16 +13,14 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub AddURL(ByVal strURL As String)
         Try
-            Dim strError As String = ""
             Dim bReuse As Boolean = False
             Dim bLink As Boolean = False
 
-            strError = strURL
             'reuse the url if it is already in list elsewhere
             Dim lUpper As Long = gArrSource.GetUpperBound(1)
             Dim lSource As Long
             For lSource = 0 To lUpper
-                If gArrSource(1, lSource) = strError Then
+                If gArrSource(1, lSource) = strURL Then
                     MsgBox("This file is already linked to another person in OBNEDOR. It may already have notes about the file." _
                            & vbCrLf & "Please continue, and add notes about this person's link to the file.")
                     bReuse = True
@@ -47,7 +45,7 @@ Partial Public Class Form1
                 ReDim Preserve gArrSource(3, iSource)
                 ' The new source ID is one more than GetMaxArray returns for column 0.
                 gArrSource(0, iSource) = GetMaxArray(gArrSource, 0) + 1
-                gArrSource(1, iSource) = strError
+                gArrSource(1, iSource) = strURL
                 gArrSource(2, iSource) = "description of source"
             End If
             FormNew.TextBoxSourceID.Text = gArrSource(0, iSource)
@@ -105,9 +103,9 @@ Partial Public Class Form1
 
             ' The hidden row boxes hold array column indexes set when the source was displayed;
             ' saving writes straight into those columns.
-            Dim giRow As Integer = GetInteger(TextBoxSourceRow.Text)
-            gArrSource(1, giRow) = TextBoxSourceFile.Text
-            gArrSource(2, giRow) = TextBoxSourceCaption.Text
+            Dim iSourceRow As Integer = GetInteger(TextBoxSourceRow.Text)
+            gArrSource(1, iSourceRow) = TextBoxSourceFile.Text
+            gArrSource(2, iSourceRow) = TextBoxSourceCaption.Text
             gArrLinkPersonSource(2, GetInteger(TextBoxLinkPersonSourceRow.Text)) = TextBoxLinkPersonSource.Text
             SaveSourceXML()
             ' These lines run only if SaveSourceXML did not throw, so on a failed save the changed

@@ -119,7 +119,7 @@ Partial Public Class Form1
         Dim sTempName As String
         Dim iTest As Integer
         Dim sWrite As String
-        Dim sReadFile As String
+        Dim sNamesFile As String
         Try
 
             If sFile = "PlaceOfBirth" Or sFile = "PlaceOfDeath" Then sFile = "Place"
@@ -138,10 +138,10 @@ Partial Public Class Form1
                 Next
             Next
 
-            sReadFile = gsFilePath & "families\names-" & LCase(sFile) & ".xyt"
+            sNamesFile = gsFilePath & "families\names-" & LCase(sFile) & ".xyt"
 
             Dim oWriter As System.IO.StreamWriter
-            oWriter = My.Computer.FileSystem.OpenTextFileWriter(sReadFile, False)
+            oWriter = My.Computer.FileSystem.OpenTextFileWriter(sNamesFile, False)
 
             Using oWriter
                 oWriter.WriteLine("Group" & "," & "Name")
@@ -197,7 +197,7 @@ Partial Public Class Form1
             Dim sStartFile As String = gsFilePath & "obnedor.cnf"
             Dim inl As String
             Dim ipos As Integer
-            Dim sAncestralView As Boolean = False
+            Dim bAncestralView As Boolean = False
             Dim bFileExists As Boolean
 
             If GetYearFormat() = True Then
@@ -235,8 +235,8 @@ Partial Public Class Form1
 
                                 Case "AncestralView"
 
-                                    If Trim(Mid(inl, ipos + 1)) = "True" Then sAncestralView = True
-                                    gbStartAncestralView = sAncestralView
+                                    If Trim(Mid(inl, ipos + 1)) = "True" Then bAncestralView = True
+                                    gbStartAncestralView = bAncestralView
                                 Case "StartMaximized"
                                     If Trim(Mid(inl, ipos + 1)) = "True" Then
                                         gbStartMaximized = True
@@ -393,7 +393,7 @@ Partial Public Class Form1
             gbStop = False
             btnBack.Enabled = False
             btnForward.Enabled = False
-            If sAncestralView = True Then Call seeAscendantsForm(iStart)
+            If bAncestralView = True Then Call seeAscendantsForm(iStart)
             Call GetUser()
 
         Catch ex As Exception
