@@ -179,15 +179,15 @@ Partial Module Module1
     Public Sub GetUser()
         'Populates global variable gsMarkBy
 
-        Dim iMvIDAs As String = gsFilePath & "markchangesby.cnf"
+        Dim sMarkByFile As String = gsFilePath & "markchangesby.cnf"
         Dim strLine As String
         Dim getIt As Integer
 
         Try
-            If File.Exists(iMvIDAs) Then
+            If File.Exists(sMarkByFile) Then
                 ' Encoding.Default is the system ANSI code page, so the file is read in that
                 ' encoding.
-                Dim objSR As New StreamReader(iMvIDAs, System.Text.Encoding.Default)
+                Dim objSR As New StreamReader(sMarkByFile, System.Text.Encoding.Default)
                 Do
                     strLine = objSR.ReadLine()
                     ' On the final read strLine is Nothing, and InStr then returns 0, so the last
@@ -261,10 +261,10 @@ Partial Module Module1
         Dim getIt As Integer
 
         Try
-            Dim iPersonFile As String = gsFilePath & "colors.cnf"
+            Dim sColorsFile As String = gsFilePath & "colors.cnf"
             iKount = 0
-            If File.Exists(iPersonFile) Then
-                Dim objSR As New StreamReader(iPersonFile, System.Text.Encoding.Default)
+            If File.Exists(sColorsFile) Then
+                Dim objSR As New StreamReader(sColorsFile, System.Text.Encoding.Default)
                 Do
                     strLine = objSR.ReadLine()
                     ' Scheme headers are matched on the first two characters of the line only.

@@ -25,7 +25,7 @@ Partial Module Module1
         Dim sMarriageInclude(0) As String
         Dim sOtherInclude(0) As String
         Dim strOld As String = ""
-        Dim arrMarrSave(18, 0) As String
+        Dim arrPersonSave(18, 0) As String
         Dim arrMarrSave0(7, 0) As String
         Dim arrOtherSave0(7, 0) As String
         Dim bMoreThanOne As Boolean = True
@@ -36,7 +36,7 @@ Partial Module Module1
         Dim bInclude As Boolean
         Dim sSourcesInclude(0) As String
         Dim lpt1 As Int32
-        Dim b As Boolean
+        Dim bFound As Boolean
         Dim lpt2 As Int32
 
         Try
@@ -57,12 +57,12 @@ Partial Module Module1
                     i = li(n)
                     bInclude = False
                     ' if there are parents
-                    If gArrPerson(giMaxRecords, i) <> "" Then
+                    If gArrPerson(10, i) <> "" Then
                         ' add fathers to the list
                         bInclude = True
-                        ' Column giMaxRecords holds the father's ID and column 11 the mother's, as
+                        ' Column 10 holds the father's ID and column 11 the mother's, as
                         ' the comments say. Both are turned into row indices for the next pass up.
-                        lParents(m) = GetPersonRowFromID(gArrPerson(giMaxRecords, i))
+                        lParents(m) = GetPersonRowFromID(gArrPerson(10, i))
                         m += 1
                         ReDim Preserve lParents(m)
 
@@ -117,7 +117,7 @@ Partial Module Module1
                         ' Every person row is scanned for each parent in the generation, so the
                         ' cost is people times generation size at each depth.
                         For m = 1 To gArrPerson.GetUpperBound(1)
-                            If gArrPerson(giMaxRecords, m) = sRecord Or gArrPerson(11, m) = sRecord Then
+                            If gArrPerson(10, m) = sRecord Or gArrPerson(11, m) = sRecord Then
                                 sOtherInclude(sOtherInclude.GetUpperBound(0)) = gArrPerson(0, m)
                                 ReDim Preserve sOtherInclude(sOtherInclude.GetUpperBound(0) + 1)
                             End If
@@ -327,54 +327,54 @@ Partial Module Module1
                     For lpt0 = 0 To lpt2
                         If sInclude(lpt0) = strOld Then
                             For n = 0 To 18
-                                arrMarrSave(n, arrMarrSave.GetUpperBound(1)) = gArrPerson(n, lpt)
+                                arrPersonSave(n, arrPersonSave.GetUpperBound(1)) = gArrPerson(n, lpt)
                             Next
-                            ReDim Preserve arrMarrSave(18, arrMarrSave.GetUpperBound(1) + 1)
+                            ReDim Preserve arrPersonSave(18, arrPersonSave.GetUpperBound(1) + 1)
                         End If
                     Next
                 Next
-                ReDim Preserve arrMarrSave(18, arrMarrSave.GetUpperBound(1) - 1)
+                ReDim Preserve arrPersonSave(18, arrPersonSave.GetUpperBound(1) - 1)
 
                 ReDim sSourcesInclude(0)
-                lpt0 = arrMarrSave.GetUpperBound(1)
+                lpt0 = arrPersonSave.GetUpperBound(1)
                 For lpt = 0 To lpt0
-                    sSourcesInclude(lpt) = arrMarrSave(0, lpt)
+                    sSourcesInclude(lpt) = arrPersonSave(0, lpt)
                     ReDim Preserve sSourcesInclude(sSourcesInclude.GetUpperBound(0) + 1)
                 Next
                 ReDim Preserve sSourcesInclude(sSourcesInclude.GetUpperBound(0) - 1)
 
-                lpt0 = arrMarrSave.GetUpperBound(1)
+                lpt0 = arrPersonSave.GetUpperBound(1)
                 ' Parent IDs that point outside the extract are blanked, so no kept person refers
                 ' to a missing row.
                 For lpt = 0 To lpt0 ' remove parents who are not included
-                    strOld = arrMarrSave(giMaxRecords, lpt)
-                    arrMarrSave(giMaxRecords, lpt) = ""
+                    strOld = arrPersonSave(10, lpt)
+                    arrPersonSave(10, lpt) = ""
                     lpt1 = sSourcesInclude.GetUpperBound(0)
                     For lpt2 = 0 To lpt1
                         If sSourcesInclude(lpt2) = strOld Then
-                            arrMarrSave(giMaxRecords, lpt) = strOld
+                            arrPersonSave(10, lpt) = strOld
                             Exit For
                         End If
                     Next
-                    strOld = arrMarrSave(11, lpt)
-                    arrMarrSave(11, lpt) = ""
+                    strOld = arrPersonSave(11, lpt)
+                    arrPersonSave(11, lpt) = ""
                     lpt1 = sSourcesInclude.GetUpperBound(0)
                     For lpt2 = 0 To lpt1
                         If sSourcesInclude(lpt2) = strOld Then
-                            arrMarrSave(11, lpt) = strOld
+                            arrPersonSave(11, lpt) = strOld
                             Exit For
                         End If
                     Next
                 Next
 
-                m = arrMarrSave.GetUpperBound(1)
+                m = arrPersonSave.GetUpperBound(1)
                 ' Row 0 is left empty and people start at row 1, matching the scans from 1. Only
                 ' columns 0 to 17 are copied, so column 18 of every new row stays empty.
                 ReDim gArrPerson(18, m + 1)
                 lpt0 = m
                 For lpt = 0 To lpt0
                     For n = 0 To 17
-                        gArrPerson(n, lpt + 1) = arrMarrSave(n, lpt)
+                        gArrPerson(n, lpt + 1) = arrPersonSave(n, lpt)
                     Next
                 Next
 
@@ -410,31 +410,31 @@ Partial Module Module1
 
                 ' save new linkpeoplesources file
                 m = gArrLinkPersonSource.GetUpperBound(1)
-                b = False
+                bFound = False
                 lpt = sSourcesInclude.GetUpperBound(0)
                 lpt0 = m
                 For lpt1 = 1 To lpt0
                     lpt2 = lpt
                     For n = 0 To lpt2
                         If gArrLinkPersonSource(0, lpt1) = sSourcesInclude(n) Then
-                            b = True
+                            bFound = True
                             Exit For
                         End If
                     Next
-                    If b Then
+                    If bFound Then
                         ' this is a good link
                     Else
                         ' Links to people outside the extract are blanked rather than removed, so
                         ' the row count stays the same.
                         gArrLinkPersonSource(0, lpt1) = ""
                     End If
-                    b = False
+                    bFound = False
                 Next
 
                 SaveLinkPeopleSourcesXML()
 
                 ' save sources xml file with links only to files we have got
-                b = False
+                bFound = False
                 m = gArrSource.GetUpperBound(1)
                 lpt = gArrLinkPersonSource.GetUpperBound(1)
                 lpt0 = m
@@ -445,18 +445,18 @@ Partial Module Module1
                     For n = 1 To lpt2
                         If gArrSource(0, lpt1) = gArrLinkPersonSource(1, n) Then
                             If gArrLinkPersonSource(0, n) <> "" Then
-                                b = True
+                                bFound = True
                                 Exit For
                             End If
                         End If
                     Next
 
-                    If b Then
+                    If bFound Then
                         ' this is a good link
                     Else
                         gArrSource(0, lpt1) = ""
                     End If
-                    b = False
+                    bFound = False
                 Next
 
                 SaveSourceXML()
@@ -481,14 +481,14 @@ Partial Module Module1
 
             ' copy the links required to new file
             Dim sRow As String = ""
-            m = arrMarrSave.GetUpperBound(1)
+            m = arrPersonSave.GetUpperBound(1)
             lpt0 = m
             For lpt = 0 To lpt0
                 ' The picture name is built the way people are shown in messages. Worked example:
                 ' column 4 "X", column 2 "Y" and ID 7 give "links\X Y id7.jpg", and the .jpeg and
                 ' .gif names are built the same way.
-                sRow = arrMarrSave(4, lpt) & " " & _
-                    arrMarrSave(2, lpt) & " id" & arrMarrSave(0, lpt)
+                sRow = arrPersonSave(4, lpt) & " " & _
+                    arrPersonSave(2, lpt) & " id" & arrPersonSave(0, lpt)
                 If My.Computer.FileSystem.FileExists(strOldPath & "links\" & sRow & ".jpg") Then
                     My.Computer.FileSystem.CopyFile(strOldPath & "links\" & sRow & ".jpg", _
                                                 gsFamilyPath & "links\" & sRow & ".jpg")

@@ -126,7 +126,7 @@ Partial Module Module1
     ''' Writes other_web.xyt, with one line per association whose id field is set.
     ''' </summary>
     Sub SaveOtherForUpload()
-        Dim iPerson As Integer
+        Dim iOther As Integer
         Dim i As Integer
         Dim sPrevLine As String
 
@@ -146,14 +146,14 @@ Partial Module Module1
                 strLine = ""
                 writer.Write(strLine, False)
 
-                For iPerson = 1 To iMaxOther
-                    If gArrOther(0, iPerson) <> "" Then
+                For iOther = 1 To iMaxOther
+                    If gArrOther(0, iOther) <> "" Then
                         i = 0
                         ' Only fields 0 to 5 go into the upload line; field 6 is not written.
                         Do
                             ' The "#ERROR 448#" marker is written as an empty quoted value.
-                            If gArrOther(i, iPerson) <> "#ERROR 448#" Then
-                                strLine &= strQ & StripQuotes(gArrOther(i, iPerson)) & strQ & ","
+                            If gArrOther(i, iOther) <> "#ERROR 448#" Then
+                                strLine &= strQ & StripQuotes(gArrOther(i, iOther)) & strQ & ","
                             Else
                                 strLine &= strQuote & ","
                             End If
@@ -161,7 +161,7 @@ Partial Module Module1
                         Loop Until i > 5
                     End If
                     If bProgShow Then
-                        Form1.ProgressBar1.Value = Form1.ProgressBar1.Maximum * iPerson / iMaxOther
+                        Form1.ProgressBar1.Value = Form1.ProgressBar1.Maximum * iOther / iMaxOther
                         Application.DoEvents()
                         If gbStop Then
                             Exit For
@@ -388,9 +388,9 @@ Partial Module Module1
                             writer.WriteLine("1 FAMS @F" & (gArrMarriage(0, j)) & "@")
                         End If
                     Next
-                    ' giMaxRecords is 10, so this reads person field 10, and field 11 is read
+                    ' This reads person field 10, and field 11 is read
                     ' next. An empty id becomes "x" so it cannot match an empty marriage field.
-                    Dim sPMum As String = gArrPerson(giMaxRecords, iPerson)
+                    Dim sPMum As String = gArrPerson(10, iPerson)
                     Dim sPDad As String = gArrPerson(11, iPerson)
                     If sPMum = "" Then
                         sPMum = "x"
@@ -471,7 +471,7 @@ Partial Module Module1
                         ' Same pairing as the FAMC test: person field 10 against marriage field 1,
                         ' and field 11 against field 2. The "x" substitution above keeps persons
                         ' with blank parent fields out of a family with a blank spouse.
-                        If gArrPerson(giMaxRecords, j) = sPDad Or gArrPerson(11, j) = sPMum Then
+                        If gArrPerson(10, j) = sPDad Or gArrPerson(11, j) = sPMum Then
                             writer.WriteLine("1 CHIL @I" & (gArrPerson(0, j)) & "@")
                         End If
                     Next

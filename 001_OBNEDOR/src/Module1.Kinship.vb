@@ -480,12 +480,11 @@ Partial Module Module1
         Try
             Dim tmp(,) As String = New String(3, 0) {}
             Dim iIndex As Integer = 0
-            Dim iLoop, iParents, iLevel, iYloop, iType As Integer
+            Dim iLoop, iParents, iLevel, iYloop, iIndexAtPassStart As Integer
             Dim pArray As Array
             Dim bKeepRunning As Boolean = True
             Dim iMaxRecords As Integer = 2000
-            Dim iRootPeople As Integer = 3
-            Dim iParentsLevel As Integer = giMaxRecords
+            Dim iMaxGenerations As Integer = 3
 
             tmp(0, iIndex) = gArrPerson(0, giFocalRow)
             tmp(1, iIndex) = 0
@@ -542,7 +541,7 @@ Partial Module Module1
                 ' The search stops after the pass that reaches y = -4, so ancestors run up to four
                 ' generations above the focal person, unless more than 2000 entries are collected
                 ' first.
-                If iYloop > iRootPeople Or iYloop < -iRootPeople Or iIndex > iMaxRecords Then bKeepRunning = False
+                If iYloop > iMaxGenerations Or iYloop < -iMaxGenerations Or iIndex > iMaxRecords Then bKeepRunning = False
             Loop
 
 
@@ -551,7 +550,7 @@ Partial Module Module1
             Do While bKeepRunning = True
 
                 iIndex = tmp.GetUpperBound(1)
-                iType = iIndex
+                iIndexAtPassStart = iIndex
 
                 ' The For bound is fixed when the pass starts, so children added now are searched
                 ' for their own children on the next pass.
@@ -599,7 +598,7 @@ Partial Module Module1
                 Next
 
                 ' A pass that adds nobody ends the search; the 2000 cap also ends it.
-                If iIndex > iType Then
+                If iIndex > iIndexAtPassStart Then
                 Else
                     bKeepRunning = False
                 End If

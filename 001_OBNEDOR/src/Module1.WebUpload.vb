@@ -261,7 +261,7 @@ Partial Module Module1
     Public Sub SaveChildrenForUpload()
 
         Dim i, j, k, iMax As Integer
-        Dim sSearchSpouseID As String
+        Dim sSearchParentID As String
         Dim iMaxChildren As Integer
         Dim bDoProgress As Boolean
 
@@ -291,7 +291,7 @@ Partial Module Module1
                     'If gArrPerson(ID) column has no value then the row is empty so do not process it
                     If gArrPerson(0, i) <> "" And gArrPerson(1, i) <> "Not Web" And gArrPerson(1, i) <> "Hide" Then
 
-                        sSearchSpouseID = gArrPerson(0, i)
+                        sSearchParentID = gArrPerson(0, i)
 
                         ' The array always has one spare slot. After two matches it has three
                         ' elements with only 0 and 1 filled, so iCounter, not the array length, is
@@ -302,7 +302,7 @@ Partial Module Module1
                             ' Children marked Not Web or Hide are left out even when the parent is
                             ' exported.
                             If gArrPerson(1, k) <> "Not Web" And gArrPerson(1, k) <> "Hide" Then
-                                If gArrPerson(10, k) = sSearchSpouseID Or gArrPerson(11, k) = sSearchSpouseID Then
+                                If gArrPerson(10, k) = sSearchParentID Or gArrPerson(11, k) = sSearchParentID Then
                                     'we have a match
                                     sArrChildRefs(iCounter) = gArrPerson(0, k)
                                     iCounter = iCounter + 1

@@ -12,16 +12,16 @@ Partial Module Module1
             Dim j As Integer = 0
             ' Column 16 must match the UUID column that SavePersonXML uses.
             Dim UUIDcol As Integer = 16
-            Dim isame As String = ""
+            Dim sUUID As String = ""
             CheckNotDuplicateUUID = True
 
             ' Index 0 of the record dimension is skipped here, as in every save loop.
             For j = 1 To gArrPerson.GetUpperBound(1)
-                isame = gArrPerson(UUIDcol, j)
+                sUUID = gArrPerson(UUIDcol, j)
                 ' Each pair is compared once and every matching pair is reported. An empty UUID
                 ' is not compared with others.
                 For i = j + 1 To gArrPerson.GetUpperBound(1)
-                    If isame <> "" AndAlso gArrPerson(UUIDcol, i) = isame Then
+                    If sUUID <> "" AndAlso gArrPerson(UUIDcol, i) = sUUID Then
                         CheckNotDuplicateUUID = False
                         ' Columns 4 and 2 are GivenNames and FamilyName in the people field table.
                         MsgBox(gArrPerson(4, j) & " " & gArrPerson(2, j) & " and " & gArrPerson(4, i) & " " & gArrPerson(2, i) & _

@@ -7,7 +7,7 @@ Imports System.Drawing.Image
 Partial Public Class fDialogueExport
 	Inherits System.Windows.Forms.Form
 
-	Dim b As Boolean
+	Dim m_bIEAdviceShown As Boolean
 
 	''' <summary>
 	''' Opens the saved chart in the browser named in browser.cnf, defaulting to Firefox. With no
@@ -69,11 +69,11 @@ Partial Public Class fDialogueExport
 					System.Diagnostics.Process.Start("safari", """" & "file:///" & sPathOut & """")
 					bDone = True
 				Case "Internet Explorer"
-					' b lives on the form instance, so this advice appears once while this form
+					' m_bIEAdviceShown lives on the form instance, so this advice appears once while this form
 					' instance exists.
-					If Not b Then
+					If Not m_bIEAdviceShown Then
 						MsgBox("Internet Explorer is not recommended here:" & vbNewLine & "it gives unsatisfactory results." & vbNewLine & "Chrome, Safari, Firefox and Opera are better.", MsgBoxStyle.Information, "XY Family Tree Advice")
-						b = True
+						m_bIEAdviceShown = True
 					End If
 					System.Diagnostics.Process.Start("iexplore", """" & "file:///" & sPathOut & """")
 					bDone = True
@@ -93,9 +93,9 @@ Partial Public Class fDialogueExport
 			bDone = True
 			If bDone Then Exit Sub
 
-			If Not b Then
+			If Not m_bIEAdviceShown Then
 				MsgBox("Internet Explorer is not recommended here:" & vbNewLine & "it gives unsatisfactory results." & vbNewLine & "Chrome, Safari, Firefox and Opera are better." & vbNewLine & "Use Tools > Options > Browser to set the default browser for XY Family Tree", MsgBoxStyle.Information, "XY Advice")
-				b = True
+				m_bIEAdviceShown = True
 			End If
 			System.Diagnostics.Process.Start("file:///" & sPathOut)
 

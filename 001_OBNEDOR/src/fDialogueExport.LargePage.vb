@@ -31,7 +31,7 @@ Partial Public Class fDialogueExport
 
         Dim style, htmlout As String
 
-        Dim XmlPath As String
+        Dim sHtmlPath As String
         Dim nLast, nFactor As Integer
         Dim nZ1, nRedStep, nGreenStep, nBlueStep, nR, nG, nB As Integer
 
@@ -554,16 +554,16 @@ Partial Public Class fDialogueExport
             ' Windows picture paths into URL-style separators.
             htmlout = Replace(htmlout, "\", "/")
 
-            XmlPath = gsFamilyPath & "my_files\" & sTitle & ".htm"
+            sHtmlPath = gsFamilyPath & "my_files\" & sTitle & ".htm"
 
             ' False overwrites any earlier page for the same title.
-            Using OutFile As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(XmlPath, False)
+            Using OutFile As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(sHtmlPath, False)
                 OutFile.WriteLine(htmlout)
                 OutFile.Close()
             End Using
 
 
-            ReadInBrowser(XmlPath)
+            ReadInBrowser(sHtmlPath)
 
 
         Catch ex As Exception

@@ -119,7 +119,7 @@ Partial Public Class fDialogueExport
     End Sub
     Private Sub ExportHTM_style2(ByVal sHTM As String)
         Try
-            Dim iID As Integer
+            Dim iMarriageRow As Integer
             Dim iIndex As Integer
             Dim iRows As Integer = Form1.DataGridViewSpouse.Rows.Count
             ' One marriage uses the grid's current row. Several ask for a 1-based row, turned into
@@ -134,9 +134,9 @@ Partial Public Class fDialogueExport
                     End If
                     iIndex -= 1
                     ' Column 6 of the spouse grid holds the index into gArrMarriage.
-                    iID = GetInteger(Form1.DataGridViewSpouse.Rows(iIndex).Cells(6).Value)
+                    iMarriageRow = GetInteger(Form1.DataGridViewSpouse.Rows(iIndex).Cells(6).Value)
                 Else
-                    iID = GetInteger(Form1.DataGridViewSpouse.Rows(Form1.DataGridViewSpouse.CurrentCell.RowIndex).Cells(6).Value)
+                    iMarriageRow = GetInteger(Form1.DataGridViewSpouse.Rows(Form1.DataGridViewSpouse.CurrentCell.RowIndex).Cells(6).Value)
                 End If
             Else
                 If sHTM = "View1" Then
@@ -149,8 +149,8 @@ Partial Public Class fDialogueExport
 
             ' Rows 1 and 2 of gArrMarriage are the two spouse IDs. Rows 3, 4 and 5 are the
             ' marriage date, end and notes.
-            Dim iPerson1 As Integer = GetPersonRowFromID(gArrMarriage(1, iID))
-            Dim iPerson2 As Integer = GetPersonRowFromID(gArrMarriage(2, iID))
+            Dim iPerson1 As Integer = GetPersonRowFromID(gArrMarriage(1, iMarriageRow))
+            Dim iPerson2 As Integer = GetPersonRowFromID(gArrMarriage(2, iMarriageRow))
 
             ' Column 0 of the person row is that person's ID.
             Dim p1 As Integer = CInt(gArrPerson(0, iPerson1))
@@ -268,16 +268,16 @@ Partial Public Class fDialogueExport
             ' Example: date "1900", end "1950" and notes "N" give "Married:
             ' 1900&nbsp;&nbsp;Marriage ended: 1950<br>N". With notes only, no leading <br> is
             ' added.
-            If gArrMarriage(3, iID) <> "" Then
-                sTmp = sTmp & "Married: " & gArrMarriage(3, iID) & "&nbsp;&nbsp;"
+            If gArrMarriage(3, iMarriageRow) <> "" Then
+                sTmp = sTmp & "Married: " & gArrMarriage(3, iMarriageRow) & "&nbsp;&nbsp;"
             End If
-            If gArrMarriage(4, iID) <> "" Then
-                sTmp = sTmp & "Marriage ended: " & gArrMarriage(4, iID)
+            If gArrMarriage(4, iMarriageRow) <> "" Then
+                sTmp = sTmp & "Marriage ended: " & gArrMarriage(4, iMarriageRow)
             End If
             If sTmp <> "" Then
                 sTmp = sTmp & "<br>"
             End If
-            sTmp = sTmp & gArrMarriage(5, iID)
+            sTmp = sTmp & gArrMarriage(5, iMarriageRow)
             If sTmp <> "" Then
                 ' Converts line breaks in the marriage notes; the date line already ends in <br>.
                 sTmp = Replace(sTmp, vbCrLf, "<br>")

@@ -75,9 +75,9 @@ Public Class frmCheckConnections
 
                 frm.Text = "People Without Any Connections"
 
-                Dim bNoFather As Boolean = False
-                Dim bNoMother As Boolean = False
+                Dim bNoParents As Boolean = False
                 Dim bNoMarriage As Boolean = False
+                Dim bNoChildren As Boolean = False
                 Dim bNoRelationship As Boolean = False
                 Dim bNoSource As Boolean = False
 
@@ -109,21 +109,21 @@ Public Class frmCheckConnections
                     ' Any recorded parent counts as a connection. The cheap parent test runs
                     ' first, and each Continue For skips the remaining scans, so a person is
                     ' listed only when all five tests fail.
-                    bNoFather = True
+                    bNoParents = True
                     If gArrPerson(10, i) <> "" Or gArrPerson(11, i) <> "" Then
-                        bNoFather = False
+                        bNoParents = False
                     End If
-                    If bNoFather = False Then Continue For
+                    If bNoParents = False Then Continue For
 
-                    bNoMother = True
+                    bNoMarriage = True
                     Dim iMaxChecks = gArrMarriage.GetUpperBound(1)
                     For rChk = 1 To iMaxChecks
                         If gArrMarriage(1, rChk) = gArrPerson(0, i) Or gArrMarriage(2, rChk) = gArrPerson(0, i) Then
-                            bNoMother = False
+                            bNoMarriage = False
                             Exit For
                         End If
                     Next
-                    If bNoMother = False Then Continue For
+                    If bNoMarriage = False Then Continue For
 
                     bNoRelationship = True
                     Dim iRelChk = gArrOther.GetUpperBound(1)
@@ -136,16 +136,16 @@ Public Class frmCheckConnections
                     If bNoRelationship = False Then Continue For
 
                     'A person may be no one's child but may have children
-                    bNoMarriage = True
+                    bNoChildren = True
                     ' Scans every person for a child that names this person as father or mother.
                     ' Each person who gets this far costs a full pass over the people.
                     For rChk = 1 To iPersonMaxChecks
                         If gArrPerson(10, rChk) = gArrPerson(0, i) Or gArrPerson(11, rChk) = gArrPerson(0, i) Then
-                            bNoMarriage = False
+                            bNoChildren = False
                             Exit For
                         End If
                     Next
-                    If bNoMarriage = False Then Continue For
+                    If bNoChildren = False Then Continue For
 
                     'A person may be not be linked to any sources
                     bNoSource = True
