@@ -380,9 +380,7 @@ Partial Public Class Form1
 
         Catch ex As Exception
             ' The error is sent only if the user clicks OK.
-            If MsgBox(Err.Description + vbCrLf + vbCrLf + "Click OK to send this error for analysis? " + vbCrLf + _
-                      "This will help to improve the program." + _
-                      vbCrLf + "No private data will be sent.", _
+            If MsgBox(Err.Description + ERRORSUFFIX, _
                       vbCritical + vbQuestion + vbOKCancel, "Whoops! an error has occurred") = vbOK Then _
                        SendError(Me.Name, Err.Description, Err.Number)
         End Try

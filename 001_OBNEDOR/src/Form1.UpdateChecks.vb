@@ -456,7 +456,7 @@ Partial Public Class Form1
             ' Error 91 arises when no row is current. It is ignored without a message. Other
             ' errors may be sent only if the user clicks OK.
             If Err().Number = 91 Then
-            ElseIf MsgBox(Err.Description & vbCrLf & vbCrLf & "Click OK to send this error for analysis? " & vbCrLf & "This will help to improve the program." & vbCrLf & "No private data will be sent.", MsgBoxStyle.OkCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton1, "Whoops! an error has occurred") = vbOK Then
+            ElseIf MsgBox(Err.Description & ERRORSUFFIX, MsgBoxStyle.OkCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton1, "Whoops! an error has occurred") = vbOK Then
                 SendError(Me.Name, Err.Description, Err.Number)
             End If
         End Try

@@ -104,14 +104,9 @@ Public Class fAscendantsAltFamily
     ''' record.
     ''' </summary>
     Private Sub GetSpouseAscendantView(ByVal iRow As Integer)
-        Dim iLastSpouse As Integer
         Dim iRowSpouse As Integer
         Dim iPersonID As Integer
-        Dim bMale As Boolean
-        Dim bFemale As Boolean
-        Dim bUnknown As Boolean
 
-        Dim strSex As String
         Dim cSex As Color
 
         ' An out-of-range row returns before the slots are cleared, so the previous spouses stay
@@ -120,7 +115,6 @@ Public Class fAscendantsAltFamily
 
         'gather iPersonID, and iRowSpouse
         iPersonID = GetInteger(gArrPerson(0, iRow))
-        strSex = gArrPerson(6, iRow)
         ' Every slot is cleared and its Tag set to 0 first, so the click handlers ignore slots not
         ' filled for this person.
         Lab20spouse.Text = ""           'None yet
@@ -143,7 +137,7 @@ Public Class fAscendantsAltFamily
         Lab25spouse.BackColor = Color.White
         lblSpouseLabel.Visible = False
         PanelLinkSpouse.Visible = False
-        Dim iCollaboratorCount As Integer = 0
+        Dim iSpouseCount As Integer = 0
         ' Columns 1 and 2 of gArrMarriage hold the two partners. m is the side matched against
         ' this person and mm is the other side.
         For m = 1 To 2
@@ -155,10 +149,10 @@ Public Class fAscendantsAltFamily
                     iRowSpouse = GetPersonRowFromID(gArrMarriage(mm, i))
                     ' Only partners whose ID resolves to a row are counted and shown.
                     If iRowSpouse > 0 Then
-                        iCollaboratorCount += 1
+                        iSpouseCount += 1
                         lblSpouseLabel.Visible = True
                         PanelLinkSpouse.Visible = True
-                        Select Case iCollaboratorCount
+                        Select Case iSpouseCount
                             Case 1
                                 lblSpouseLabel.Text = "Spouse"
                             Case Else
@@ -176,7 +170,7 @@ Public Class fAscendantsAltFamily
 
                         ' A seventh or later spouse is counted but has no slot, so it is not
                         ' shown.
-                        Select Case iCollaboratorCount
+                        Select Case iSpouseCount
                             Case 1
                                 Lab20spouse.Text = getPerson(iRowSpouse)
                                 Lab20spouse.Tag = iRowSpouse
@@ -245,35 +239,19 @@ Public Class fAscendantsAltFamily
     ''' </summary>
     Private Sub SeeAscendants(ByVal iRow As Integer)
 
-        'RELEASE 2.60.02 changes
-        '    Changed to display the spouse of the focal person
         Try
             Dim iPersonID As Integer = 0
             Dim iRowPrimary As Integer = 0
-            Dim iRowSpouse As Integer = 0
             Dim strTempPerson As String = ""
             Dim strTempPersonAltFamily As String = ""
-            Dim strTempPersonNext As String = ""
             Dim bAltFamilyFound As Boolean = False
-            Dim strDivorced As String = ""
-            Dim bAltFamilyUUIDfound As Boolean = False
             Dim iRowPrimaryAltFamily As Integer
-            Dim iRowSpouseAltFamily As Integer
             Dim iRowPersonAltFamily As Integer
-            Dim iCollaboratorCount As Integer
             Dim iPersons As Integer
             Dim iRowPersons(0) As Integer
             Dim iChildrenCount As Integer
-            Dim iChildrenCountAltFamily As Integer
-            Dim iChildCount As Integer
 
-            Dim bShortenChild As Boolean = False
-            Dim strTempPersonChild As String = ""
-            Dim strNameAltFamily As String = ""
-            Dim strNameMatchAltFamily As String = ""
             Dim bAltFamilyPersonUUIDfound As Boolean = False
-            Dim bMatchNameUUID As Boolean = False
-            Dim strNameMatch As String = ""
 
             'Add in alt family match logic and display of the person.
             Lab20.Text = getPerson(iRow, False)
@@ -363,22 +341,22 @@ Public Class fAscendantsAltFamily
                 Dim strNameAddendum As String = ""
                 ' Children get match notes only when the focal person was found in the other tree.
                 If bAltFamilyFound Then
-                    Dim strParentUUID = gArrPerson(16, iRowPersons(i))
+                    Dim strChildUUID = gArrPerson(16, iRowPersons(i))
                     ' The value returned here is compared with the child's "column 4, space,
                     ' column 2" text below.
-                    Dim strChildUUID = GetAltFamilyPersonFromUUID(strParentUUID)
-                    If GetAltFamilyPersonRowFromUUID(strParentUUID) > 0 Then
+                    Dim strAltFamilyName = GetAltFamilyPersonFromUUID(strChildUUID)
+                    If GetAltFamilyPersonRowFromUUID(strChildUUID) > 0 Then
                         strNameAddendum = "[Matched UUID only]"
                     End If
                     Dim strNameOfRowToAdd = gArrPerson(4, iRowPersons(i)) & " " & gArrPerson(2, iRowPersons(i))
                     ' This is a partial match on the first three and last three characters.
                     ' Example: "Abcdef Ghijk" reduces to "Abcijk" on both sides.
-                    If Microsoft.VisualBasic.Left(strChildUUID, 3) & Microsoft.VisualBasic.Right(strChildUUID, 3) = Microsoft.VisualBasic.Left(strNameOfRowToAdd, 3) & Microsoft.VisualBasic.Right(strNameOfRowToAdd, 3) Then
+                    If Microsoft.VisualBasic.Left(strAltFamilyName, 3) & Microsoft.VisualBasic.Right(strAltFamilyName, 3) = Microsoft.VisualBasic.Left(strNameOfRowToAdd, 3) & Microsoft.VisualBasic.Right(strNameOfRowToAdd, 3) Then
                         strNameAddendum = "[Matched UUID and partial name]"
                     End If
                     ' These checks run from weakest to strongest and each one overwrites the note,
                     ' so the strongest match that applies is the one shown.
-                    If strChildUUID = gArrPerson(4, iRowPersons(i)) & " " & gArrPerson(2, iRowPersons(i)) Then
+                    If strAltFamilyName = gArrPerson(4, iRowPersons(i)) & " " & gArrPerson(2, iRowPersons(i)) Then
                         strNameAddendum = "[Matched UUID and NAME]"
                     End If
 
@@ -747,12 +725,12 @@ Public Class fAscendantsAltFamily
 
     Private Sub Lab20Notes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Lab20Notes.Click
         Try
-            Using fNotesV2 As New fNotes
-            fNotesV2.MdiParent = MdiParent
+            Using frmNotes As New fNotes
+            frmNotes.MdiParent = MdiParent
             ' The full notes are read from giFocalRow, so it must equal the row currently shown.
-            fNotesV2.TextBox1.Text = gArrPerson(14, giFocalRow)
-            fNotesV2.StartPosition = FormStartPosition.CenterScreen
-            fNotesV2.ShowDialog()
+            frmNotes.TextBox1.Text = gArrPerson(14, giFocalRow)
+            frmNotes.StartPosition = FormStartPosition.CenterScreen
+            frmNotes.ShowDialog()
             End Using
         Catch ex As Exception
             MsgBox(Err.Description)

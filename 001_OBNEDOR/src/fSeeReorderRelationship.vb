@@ -237,10 +237,7 @@ Public Class fSeeReorderRelationship
                 End If
 
             Catch ex As Exception
-                Select Case MsgBox(Err.Description & vbCrLf & _
-                          vbCrLf & "Click OK to send this error for analysis? " & vbCrLf & _
-                          "This will help to improve the program." & vbCrLf & _
-                          "No private data will be sent.", _
+                Select Case MsgBox(Err.Description & ERRORSUFFIX, _
                           MsgBoxStyle.Question + MsgBoxStyle.OkCancel + MsgBoxStyle.Critical, _
                           "Whoops! error " & Err.Number & " has occurred")
                     Case MsgBoxResult.Ok

@@ -90,11 +90,11 @@ Public Class fclsChildAddMarriage
     End Sub
 
     Private Sub ComboBoxSpouseID_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBoxSpouseID.SelectedIndexChanged
-        Dim iMe As Integer
+        Dim iIDStart As Integer
         ' The list item ends with "ID=" and the ID, so the ID starts three characters after the
         ' match. For example, with "ID=" at position 25 in "…   ID=42", Mid from 28 gives "42".
-        iMe = InStr(ComboBoxSpouseID.SelectedItem, "ID=") + 3
-        Me.TextBoxSpouseID.Text = Mid(ComboBoxSpouseID.SelectedItem, iMe)
+        iIDStart = InStr(ComboBoxSpouseID.SelectedItem, "ID=") + 3
+        Me.TextBoxSpouseID.Text = Mid(ComboBoxSpouseID.SelectedItem, iIDStart)
         Me.TextBoxSpouseID.Enabled = False
     End Sub
 

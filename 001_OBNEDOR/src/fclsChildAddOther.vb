@@ -6,18 +6,18 @@ Public Class fclsChildAddOther
         Try
             'Check both boxes for input
             If Not CheckBox1.Checked And Not CheckBox2.Checked Then
-                MsgBox("Please choose either a new person or an existing one.", 64, "OBNEDOR")
+                MsgBox("Please choose either a new person or an existing one.", MsgBoxStyle.Information, "OBNEDOR")
                 Exit Sub
             End If
             If CheckBox1.Checked Then
                 If Len(TextBoxForename.Text) = 0 Or Len(TextBoxSurname.Text) = 0 Then
-                    MsgBox("Please show at least one given name and one family name.", 0 + 0, "OBNEDOR")
+                    MsgBox("Please show at least one given name and one family name.", MsgBoxStyle.OkOnly, "OBNEDOR")
                     Exit Sub
                 End If
             End If
             If CheckBox2.Checked Then
                 If Len(TextBoxOtherPersonID.Text) = 0 Then
-                    MsgBox("Please choose an existing person.", 0 + 0, "OBNEDOR")
+                    MsgBox("Please choose an existing person.", MsgBoxStyle.OkOnly, "OBNEDOR")
                     Exit Sub
                 End If
             End If
@@ -25,7 +25,7 @@ Public Class fclsChildAddOther
             ' checkbox is ticked.
             If TextBoxOtherPersonID.Text = "" Then
                 If Len(TextBoxForename.Text) = 0 Or Len(TextBoxSurname.Text) = 0 Then
-                    MsgBox("Please show at least one forename and one surname.", 0 + 0, "OBNEDOR")
+                    MsgBox("Please show at least one forename and one surname.", MsgBoxStyle.OkOnly, "OBNEDOR")
                     Exit Sub
                 ElseIf ComboBoxSex.Text = "M" Or ComboBoxSex.Text = "F" Or ComboBoxSex.Text = "U" Or CheckBox2.Checked = True Then
                     Dim i As Integer = gArrPerson.GetUpperBound(1) + 1
@@ -57,7 +57,7 @@ Public Class fclsChildAddOther
                     End If
                 Else
                     'no sex selected
-                    MsgBox("Please indicate the sex of this new person.", 0 + 0, "OBNEDOR")
+                    MsgBox("Please indicate the sex of this new person.", MsgBoxStyle.OkOnly, "OBNEDOR")
                     Exit Sub
                 End If
             Else
@@ -195,12 +195,12 @@ Public Class fclsChildAddOther
         'Save new person only
         'Check both boxes for input
         If CheckBox2.Checked Then
-            MsgBox("This only applies to new entries.", 64, "OBNEDOR")
+            MsgBox("This only applies to new entries.", MsgBoxStyle.Information, "OBNEDOR")
             Exit Sub
         Else
             If CheckBox1.Checked Then
                 If Len(TextBoxForename.Text) = 0 Or Len(TextBoxSurname.Text) = 0 Then
-                    MsgBox("Please show at least one given name and one family name.", 0 + 0, "OBNEDOR")
+                    MsgBox("Please show at least one given name and one family name.", MsgBoxStyle.OkOnly, "OBNEDOR")
                     Exit Sub
                 End If
             End If
@@ -223,7 +223,7 @@ Public Class fclsChildAddOther
                 SavePersonXML()
             Else
                 'no sex selected
-                MsgBox("Please indicate the sex of this new person.", 0 + 0, "OBNEDOR")
+                MsgBox("Please indicate the sex of this new person.", MsgBoxStyle.OkOnly, "OBNEDOR")
                 Exit Sub
             End If
         End If

@@ -311,7 +311,7 @@ Module ModConvert
             ' sent with the tag "modConvert1".
             If InStr(Err.Description, "Could not find") Then
             Else
-                If MsgBox(Err.Description & vbCrLf & vbCrLf & "Click OK to send this error for analysis? " & vbCrLf & "This will help to improve the program." & vbCrLf & "No private data will be sent.", vbCritical + vbOKCancel + vbQuestion, "Whoops! an error has occurred") = vbOK Then SendError("modConvert1", Err.Description, Err.Number)
+                If MsgBox(Err.Description & ERRORSUFFIX, vbCritical + vbOKCancel + vbQuestion, "Whoops! an error has occurred") = vbOK Then SendError("modConvert1", Err.Description, Err.Number)
             End If
         Finally
             'delete do_not_delete file
@@ -372,7 +372,7 @@ Module ModConvert
                     If Err.Number = 5 Then
                         MsgBox("An error has occurred." & vbCrLf & "The most likely reason is that you have installed XY Family Tree" & vbCrLf & "into the Program Files folder on your PC and it runs Windows Vista or Windows 7." & vbCrLf & "XY Family Tree needs full access to all it's own files" & vbCrLf & "and cannot work in the Program Files folder because of restrictions on that folder." & vbCrLf & "You can install it in any other folder on your PC that does not have restrictions." & vbCrLf & "Best to use the default installation location or create a new folder of your own." & vbCrLf & "Alternatively, find " & gsFilePath & "families\" & "do_not_delete.me " & vbCrLf & "and delete it manually.")
                     End If
-                    If MsgBox(Err.Description & vbCrLf & vbCrLf & "Click OK to send this error for analysis? " & vbCrLf & "This will help to improve the program." & vbCrLf & "No private data will be sent.", vbCritical + vbOKCancel + vbQuestion, "Whoops! an error has occurred") = vbOK Then SendError("modConvert2", Err.Description, Err.Number)
+                    If MsgBox(Err.Description & ERRORSUFFIX, vbCritical + vbOKCancel + vbQuestion, "Whoops! an error has occurred") = vbOK Then SendError("modConvert2", Err.Description, Err.Number)
                 End If
             End Try
         End Try
