@@ -406,7 +406,7 @@ Public Class Form1
         Dim iEndE As Integer
         Dim j As Integer
         Dim i As Integer
-        Dim garrTemp(4, 0) As String
+        Dim arrTempRow(4, 0) As String
 
         Try
             iEndE = garrSource.GetUpperBound(1)
@@ -414,18 +414,18 @@ Public Class Form1
             For j = 0 To iEndE
                 For vNext = 0 To iEndE - j - 1
                     ' Bubble sort on column 1, the file name, moving all five columns of a row
-                    ' together through garrTemp. Nothing compares as an empty string, so rows
+                    ' together through arrTempRow. Nothing compares as an empty string, so rows
                     ' without a file, including the spare blank row, sort first.
                     If garrSource(1, vNext) > garrSource(1, vNext + 1) Then
 
                         For c = 0 To 4
-                            garrTemp(c, 0) = garrSource(c, (vNext + 1))
+                            arrTempRow(c, 0) = garrSource(c, (vNext + 1))
                         Next
                         For c = 0 To 4
                             garrSource(c, (vNext + 1)) = garrSource(c, vNext)
                         Next
                         For c = 0 To 4
-                            garrSource(c, vNext) = garrTemp(c, 0)
+                            garrSource(c, vNext) = arrTempRow(c, 0)
                         Next
                     End If
                 Next
@@ -875,7 +875,7 @@ Public Class Form1
         Dim sRecord As String = ""
         Dim i As Integer
         '------Destination for array position----------
-        Dim iFile As Integer = 0
+        Dim ip As Integer = 0
         Dim c As Integer
         Dim n As Integer
 
@@ -900,12 +900,12 @@ Public Class Form1
                     If garrSource(0, i) = "" Or garrSource(1, i) = "" Then
 
                     Else
-                        '------------iFile in array garrSwapID is the new person number-------
-                        iFile = System.Array.IndexOf(garrSwapID, garrSource(c, i))
+                        '------------ip in array garrSwapID is the new person number-------
+                        ip = System.Array.IndexOf(garrSwapID, garrSource(c, i))
                         ' The lookup above uses c, which is still 0 in Part I, so it reads column
                         ' 0, the old person ID. A person not in garrSwapID gets no link row.
-                        If iFile > -1 Then
-                            sw.Write("""" & CStr(iFile + 1) & """,")
+                        If ip > -1 Then
+                            sw.Write("""" & CStr(ip + 1) & """,")
 
                             ' Column 4 is the shared link ID set by RationaliseSource, so every
                             ' person linked to the same file points at the same source row.
@@ -1074,9 +1074,9 @@ Public Class Form1
         Dim sKey As String       '---Stores the heading for the individual line
         Dim sPrevKey As String
         Dim sPerson As String
-        Dim garrTempArray() As String
+        Dim arrFamilyMembers() As String
         Dim i As Integer
-        Dim g As Integer
+        Dim iLevel As Integer
         Dim z As Integer
         Dim sParentOfSpouse As String
 
@@ -1092,10 +1092,10 @@ Public Class Form1
                 s0 = ""
                 sPrevKey = ""
                 sCurLevel = "zz"
-                ' garrTempArray holds the husband, wife and children of the current family in the
+                ' arrFamilyMembers holds the husband, wife and children of the current family in the
                 ' order read, so a family media file can be linked to each of them. Only slots 0
                 ' to 30 are cleared and scanned.
-                ReDim garrTempArray(30000)
+                ReDim arrFamilyMembers(30000)
                 i = 0
 
                 Do
@@ -1106,7 +1106,7 @@ Public Class Form1
                     If sInline = "" Or Strings.Left(sInline, 4) = "----" Then
                         If Strings.Left(sInline, 4) = "----" Then
                             For i = 0 To 30
-                                garrTempArray(i) = ""
+                                arrFamilyMembers(i) = ""
                             Next
                             i = 0
                         End If
@@ -1114,8 +1114,8 @@ Public Class Form1
                     Else
                         ' The first character must be a digit. Any other line makes CInt throw,
                         ' and the import stops with a failure.
-                        g = CInt(Strings.Left(sInline, 1))
-                        Select Case g
+                        iLevel = CInt(Strings.Left(sInline, 1))
+                        Select Case iLevel
                             Case 0
                                 garrCurrentLevel(0) = Mid(sInline, 3, 4)
                                 For z = 1 To 10
@@ -1196,7 +1196,7 @@ Public Class Form1
                                             ' Only a NAME directly under INDI counts. The first
                                             ' one is split into surname and forenames, and later
                                             ' ones are kept in the notes.
-                                            If garrCurrentLevel(g - 1) = "INDI" Then
+                                            If garrCurrentLevel(iLevel - 1) = "INDI" Then
                                                 If garrPerson(2, iPerson) = "" Then
                                                     ExtractPersonName(Mid(sInline, iStart), iPerson)
                                                 Else
@@ -1207,10 +1207,10 @@ Public Class Form1
                                         Case "OTHN", "_AKA", "_FRK", "NICK", "ALIA", "_OTH", _
                                                 "AKAN", "ADPN"
                                             ' These keys are read only at level 2 under INDI. The
-                                            ' g > 1 test keeps g - 2 from going below 0.
-                                            If g > 1 Then
+                                            ' iLevel > 1 test keeps iLevel - 2 from going below 0.
+                                            If iLevel > 1 Then
                                                 '---If not indi then change name part of NAME field----
-                                                If garrCurrentLevel(g - 2) = "INDI" Then
+                                                If garrCurrentLevel(iLevel - 2) = "INDI" Then
                                                     garrPerson(14, iPerson) = garrPerson(14, iPerson) _
                                                         & "Alternative name: " & Mid(sInline, iStart) & vbNewLine
                                                 End If
@@ -1228,7 +1228,7 @@ Public Class Form1
                                             End If
 
                                         Case "DATE"
-                                            Select Case garrCurrentLevel(g - 1)
+                                            Select Case garrCurrentLevel(iLevel - 1)
                                                 Case "BIRT"
                                                     garrPerson(7, iPerson) = Mid(sInline, iStart)
                                                 Case "DEAT"
@@ -1236,7 +1236,7 @@ Public Class Form1
                                             End Select
 
                                         Case "PLAC"
-                                            Select Case garrCurrentLevel(g - 1)
+                                            Select Case garrCurrentLevel(iLevel - 1)
                                                 Case "BIRT"
                                                     garrPerson(5, iPerson) = Mid(sInline, iStart)
                                                 Case "DEAT"
@@ -1245,19 +1245,19 @@ Public Class Form1
 
                                         Case "NOTE"
                                             '-----At the level 2----
-                                            If garrCurrentLevel(g - 1) = "OBJE" Then
+                                            If garrCurrentLevel(iLevel - 1) = "OBJE" Then
                                                 garrSource(3, iSource) = Mid(sInline, iStart)
-                                            ElseIf garrCurrentLevel(g - 1) = "ASSO" Then
+                                            ElseIf garrCurrentLevel(iLevel - 1) = "ASSO" Then
                                                 garrOther(5, iOther) = Mid(sInline, iStart)
                                             End If
 
                                         Case "TITL"
-                                            If garrCurrentLevel(g - 1) = "OBJE" Then
+                                            If garrCurrentLevel(iLevel - 1) = "OBJE" Then
                                                 garrSource(2, iSource) = Mid(sInline, iStart)
                                             End If
 
                                         Case "FILE"
-                                            If garrCurrentLevel(g - 1) = "OBJE" Then
+                                            If garrCurrentLevel(iLevel - 1) = "OBJE" Then
                                                 garrSource(1, iSource) = Mid(sInline, iStart)
                                             End If
 
@@ -1294,10 +1294,10 @@ Public Class Form1
                                         Case "HUSB"
                                             ' Only the first HUSB and the first WIFE are kept.
                                             ' Each kept spouse, and every CHIL, also goes into
-                                            ' garrTempArray for family media links.
+                                            ' arrFamilyMembers for family media links.
                                             If garrFamily(1, iPerson) = "" Then
                                                 garrFamily(1, iPerson) = Mid(sInline, iStart)
-                                                garrTempArray(i) = garrFamily(1, iPerson)
+                                                arrFamilyMembers(i) = garrFamily(1, iPerson)
                                                 i = i + 1
                                             Else
                                                 '----SKIP
@@ -1306,18 +1306,18 @@ Public Class Form1
                                         Case "WIFE"
                                             If garrFamily(2, iPerson) = "" Then
                                                 garrFamily(2, iPerson) = Mid(sInline, iStart)
-                                                garrTempArray(i) = garrFamily(2, iPerson)
+                                                arrFamilyMembers(i) = garrFamily(2, iPerson)
                                                 i = i + 1
                                             Else
                                                 '--SKIP -----
                                             End If
 
                                         Case "CHIL"
-                                            garrTempArray(i) = Mid(sInline, iStart)
+                                            arrFamilyMembers(i) = Mid(sInline, iStart)
                                             i = i + 1
 
                                         Case "DATE"
-                                            sParentOfSpouse = garrCurrentLevel(g - 1)
+                                            sParentOfSpouse = garrCurrentLevel(iLevel - 1)
                                             ' Only a DATE under MARR is kept, as the marriage
                                             ' date.
                                             If sParentOfSpouse = "MARR" Then garrFamily(3, iPerson) = Mid(sInline, iStart)
@@ -1327,14 +1327,14 @@ Public Class Form1
                                             '-----The family media file is linked to each member of the family----
                                             i = 0
                                             ' A family media file is linked to every member in
-                                            ' garrTempArray. Each member gets its own source row
+                                            ' arrFamilyMembers. Each member gets its own source row
                                             ' and link ID, and RationaliseSource later gives rows
                                             ' with the same file one shared ID.
                                             Do
-                                                If garrTempArray(i) <> "" Then
+                                                If arrFamilyMembers(i) <> "" Then
                                                     iSource = UBound(garrSource, 2)
                                                     ReDim Preserve garrSource(4, iSource + 1)
-                                                    garrSource(0, iSource) = garrTempArray(i)
+                                                    garrSource(0, iSource) = arrFamilyMembers(i)
                                                     garrSource(4, iSource) = CStr(iSource)
                                                     garrSource(1, iSource) = Mid(sInline, iStart)
                                                 End If
