@@ -133,7 +133,7 @@ Partial Public Class Form1
             Refresh()
             'display Read Gedcom form
 
-            Dim lngResult As Long = Shell(gsConfigPath & "ReadGedcom.exe", AppWinStyle.NormalFocus, True)
+            Shell(gsConfigPath & "ReadGedcom.exe", AppWinStyle.NormalFocus, True)
             LoadFamilyNames()
 
         Catch ex As Exception
@@ -168,8 +168,6 @@ Partial Public Class Form1
         'giving ID
         'switching to ID
 
-        Dim arrGiving(18) As String
-        Dim arrReceiving(18) As String
         Dim arrSwitching(18) As String
         Dim i As Integer
 
@@ -216,7 +214,7 @@ Partial Public Class Form1
                 For i = 0 To DataGridViewSiblings.RowCount - 1
                     ' Cells(1) holds the person ID shown in TextBoxID, while Cells(0) holds the
                     ' row used for the swap.
-                    If DataGridViewSiblings.Rows(i).Cells(1).Value = CStr(TextBoxID.Text) Then
+                    If DataGridViewSiblings.Rows(i).Cells(1).Value = TextBoxID.Text Then
                         'Can't se it back
                         If i > 0 Then
                             lngRowGiving = CInt(DataGridViewSiblings.Rows(i).Cells(0).Value)
@@ -266,7 +264,7 @@ Partial Public Class Form1
                 'Find row with highlighted Child ID
 
                 For i = 0 To DataGridViewSiblings.RowCount - 1
-                    If DataGridViewSiblings.Rows(i).Cells(1).Value = CStr(TextBoxID.Text) Then
+                    If DataGridViewSiblings.Rows(i).Cells(1).Value = TextBoxID.Text Then
                         'Can't se it back
 
                         If i < DataGridViewSiblings.RowCount - 1 Then

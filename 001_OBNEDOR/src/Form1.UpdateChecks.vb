@@ -448,7 +448,7 @@ Partial Public Class Form1
 
     Private Sub OneClickDataGridViewSource()
         Try
-            Dim irow As Integer : irow = CInt(DataGridViewSource.CurrentRow.Index.ToString)
+            Dim irow As Integer : irow = DataGridViewSource.CurrentRow.Index
             TextBoxDataGridViewSourceRow.Text = irow
             DataGridRowMove(irow)
             btnFind.Tag = "nowt"

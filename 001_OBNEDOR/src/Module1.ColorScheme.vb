@@ -218,7 +218,6 @@ Partial Module Module1
         Dim iColSchFile As String = gsFilePath & "colorscheme.cnf"
         Dim strLine As String
         Dim getIt As Integer
-        Dim step2 As Integer
         Try
             If File.Exists(iColSchFile) Then
                 Dim objSR As New StreamReader(iColSchFile, System.Text.Encoding.Default)
@@ -229,8 +228,7 @@ Partial Module Module1
                         ' The key must be exactly "Scheme". Each such line applies its colours in
                         ' turn, so a later line overrides an earlier one.
                         If Left(strLine, getIt - 1) = "Scheme" Then
-                            step2 = getIt
-                            GetColors(Mid(strLine, step2 + 1))
+                            GetColors(Mid(strLine, getIt + 1))
                         End If
                     End If
                 Loop Until strLine Is Nothing
@@ -251,8 +249,6 @@ Partial Module Module1
 
     Public Sub GetColors(ByVal iScheme As String)
         'Populates rgb as it reads record, for current styles
-        Dim sHold1 As String
-        Dim sHold2 As String
         Dim sRB As String
         Dim sGB As String
         Dim sBB As String

@@ -15,7 +15,6 @@ Partial Module Module1
         Dim iPerson As Integer
         Dim i As Integer
         Dim sID As String
-        Dim sMarriage As String
         Dim arr() As String
         Dim iFound As Integer
         Dim iCntr As Integer
@@ -29,7 +28,6 @@ Partial Module Module1
                 Form1.btnStop.Visible = True
             End If
             Dim strFile As String = (gsFilePath & "upload\" & "person_marriage_web.xyt")
-            Dim strQuote As String = Chr(34) & Chr(34)
             Dim strQ As String = Chr(34)
             Dim strLine As String
             Using writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(strFile, False)
@@ -128,7 +126,6 @@ Partial Module Module1
     Sub SaveOtherForUpload()
         Dim iOther As Integer
         Dim i As Integer
-        Dim sPrevLine As String
 
         Dim bProgShow As Boolean
         Try
@@ -192,7 +189,6 @@ Partial Module Module1
         Dim iPerson As Integer
         Dim i As Integer
         Dim sID As String
-        Dim sOther As String
         Dim arr() As String
         Dim iFound As Integer
         Dim iCntr As Integer
@@ -205,7 +201,6 @@ Partial Module Module1
                 Form1.btnStop.Visible = True
             End If
             Dim strFile As String = (gsFilePath & "upload\" & "person_other_web.xyt")
-            Dim strQuote As String = Chr(34) & Chr(34)
             Dim strQ As String = Chr(34)
             Dim strLine As String
             Using writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(strFile, False)
@@ -331,11 +326,8 @@ Partial Module Module1
     ''' </summary>
     Public Sub ExportGedcom(str As String)
         Dim iPerson As Integer
-        Dim i As Integer
         Dim sID As String
-        Dim sMarriageID As String
         Dim j As Integer
-        Dim bMore As Boolean
         Dim bProgShow As Boolean
 
         Try

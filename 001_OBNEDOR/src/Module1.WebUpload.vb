@@ -28,7 +28,6 @@ Partial Module Module1
             Dim bReplaceFamilyName As Boolean = False
             Dim sReplaceFamilyNameWith As String = "HIDDEN"
             Dim bAssumeUpdatedAreliving As Boolean = True
-            Dim bKeepYearDOBofDead As Boolean
 
             Dim sFilename As String = gsFilePath & "upload\person_web.xyt"
             Dim objWriter As StreamWriter
@@ -37,7 +36,6 @@ Partial Module Module1
             Dim iLine As Integer
             Dim bNotDead As Boolean
             Dim sBlankField As String = """"""
-            Dim sEndOfField As String = """"
 
             'Load xyprivacy.cnf settings to decide what data is kept private and hidden in the web file
             'These defaults are changed for families where copyright %is not controlled, or may be shared,
@@ -262,7 +260,6 @@ Partial Module Module1
 
         Dim i, j, k, iMax As Integer
         Dim sSearchParentID As String
-        Dim iMaxChildren As Integer
         Dim bDoProgress As Boolean
 
         Dim sArrChildRefs() As String
@@ -270,8 +267,6 @@ Partial Module Module1
         Dim sFilename As String = gsFilePath & "upload\person_children_web.xyt"
         Dim objWriter As StreamWriter
         Dim strToWrite As String
-        Dim sBlankField As String = """"""
-        Dim sEndOfField As String = """"
         Dim iCounter As Integer
 
         Try
@@ -435,8 +430,6 @@ Partial Module Module1
             Dim sFilename As String = gsFamilyPath & "sources.xml"
             Dim objWriter As StreamWriter
             Dim strToWrite As String
-            Dim sBlankField As String = """"""
-            Dim sEndOfField As String = """"
             Dim sTag As String
 
             SaveBackup()
@@ -534,8 +527,6 @@ Partial Module Module1
             Dim sFilename As String = gsFamilyPath & "sources.xml"
             Dim objWriter As StreamWriter
             Dim strToWrite As String
-            Dim sBlankField As String = """"""
-            Dim sEndOfField As String = """"
             Dim sTag As String
 
             SaveBackup()
@@ -651,7 +642,6 @@ Partial Module Module1
             Dim objWriter As StreamWriter
             Dim strToWrite As String
             Dim sBlankField As String = """"""
-            Dim sEndOfField As String = """"
 
             objWriter = My.Computer.FileSystem.OpenTextFileWriter(sFilename, False)
             strToWrite = ""

@@ -18,7 +18,6 @@ Partial Module Module1
             ' Exits before the ReDim, so a missing file leaves whatever gArrPersonAltFamily held
             ' from an earlier load.
             If Not File.Exists(sIn) Then Exit Sub
-            Dim iTotal As Integer
             ' ReDim Preserve can only resize the last dimension, so fields are the first index and
             ' people the second. Row 0 holds the column names and people start at row 1. The fixed
             ' capacity of 150000 rows means a larger file throws an index error, which lands in
@@ -46,7 +45,6 @@ Partial Module Module1
 
             xmlDoc.Load(sIn) 'load the file.
             Dim llNodes As XmlNodeList = xmlDoc.DocumentElement.SelectNodes("person")
-            iTotal = llNodes.Count
             Dim i As Integer = 1
 
             For Each llNode As XmlNode In llNodes

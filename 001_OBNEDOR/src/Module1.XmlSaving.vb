@@ -85,15 +85,12 @@ Partial Module Module1
     '================================================================================
     Public Sub SavePersonXML()
         Try
-            Dim k As Integer
             Dim i As Integer
             Dim Icol As Integer
             Dim sFile As String = gsFamilyPath & "people.xml"
             Dim strOut As String
             Dim sTagName As String
 
-            Dim strSQ As String = """""" 'Two double quotes
-            Dim strDQ As String = """" 'One double quote
             ' The backup must run before OpenTextFileWriter truncates people.xml, or the day's
             ' copy would capture an empty file.
             SaveBackup()
@@ -229,15 +226,12 @@ Partial Module Module1
     '================================================================================
     Public Sub SaveMarriageXML()
         Try
-            Dim k As Integer
             Dim i As Integer
             Dim Icol As Integer
             Dim sFile As String = gsFamilyPath & "marriages.xml"
             Dim strOut As String
             Dim sTagName As String
 
-            Dim strSQ As String = """""" 'Two double quotes
-            Dim strDQ As String = """" 'One double quote
 
             Dim Maxrec As Integer
             Dim ArrXMLFields(1, 7) As String
@@ -312,15 +306,12 @@ Partial Module Module1
     ' ================================================================================
     Public Sub SaveOtherXML()
         Try
-            Dim k As Integer
             Dim i As Integer
             Dim Icol As Integer
             Dim sFile As String = gsFamilyPath & "associations.xml"
             Dim strOut As String
             Dim sTagName As String
 
-            Dim strSQ As String = """""" 'Two double quotes
-            Dim strDQ As String = """" 'One double quote
 
             Dim Maxrec As Integer
             Dim ArrXMLFields(1, 7) As String

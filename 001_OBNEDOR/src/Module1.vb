@@ -21,7 +21,6 @@ Partial Module Module1
     Public giFileNum As Long           'stores the current filenumber
     Public giPointer As Integer    'stores a pointer into the arrays
     Public giPointerMax As Integer      ' array max size
-    Public bArrowClicked As Boolean        'set if we have just clicked the forward/backward arrow
     Public gbArrowClickedForward As Boolean        'set if we have just clicked the forward arrow
     Public gbArrowClickedBackward As Boolean        'set if we have just clicked the backward arrow
     Public gbChanged As Boolean            'set if the database has changed in some way
@@ -30,7 +29,6 @@ Partial Module Module1
     Public giFocalRow As Integer            'the row number that stores the current focal person
     Public giStartPerson As Integer      ' 1 if we've been directed to start another dataset at a specific person
     Public gbStop As Boolean        'set to stop something that is already running
-    Public gbWarnedShare As Boolean        'set if we have already warned the user about a share message failure
     Public gbReadOnly As Boolean        'the data directory is read only
     Public gsDialogueReturn As String 'This line is used by the simple dialogue return routine which allows sending data to and receiving data from table forms
     Public gsURL As String 'the url to open
@@ -44,7 +42,6 @@ Partial Module Module1
     Public gArrMarriage(7, 0) As String     'array holding all of the data for marriages
 
     Public gArrOther(7, 0) As String     'array holding all of the data for Assocations
-    Public gArrMedia(3, 0) As String     'array holding all of the data for media
     Public gArrSource(3, 0) As String     'array holding all of the data for sources
     Public gArrLinkPersonSource(3, 0) As String     'array holding all of the data for linking persons and sources
     Public garrNamesGiven(1, 0) As String     'array holding all of the given names data
@@ -70,7 +67,6 @@ Partial Module Module1
     Public gsLicensedTo As String = ""
     Public gbMediaPlayedAlready As Boolean = False     'just to check that media not playing prior to standard opens
 
-    Public gbScreenResized As Boolean = False
     Public gbStartMaximized As Boolean = False
     Public gsStartFamilyName As String = ""
     Public giStartPersonID As Integer = 0
@@ -216,7 +212,6 @@ Public Sub ReadArray()
         Dim i As Integer        'loop counters
         Dim j As Integer
         Dim k As Integer
-        Dim strField As String
         Dim fullPath As String
         Dim bUseProgressBar As Boolean
 
@@ -269,8 +264,7 @@ Public Sub ReadArray()
 
                                 j = 0   'indexing i;e; fields on a line
                                 For Each eachField In allFields
-                                    strField = eachField
-                                    gArrPerson(j, i) = strField
+                                    gArrPerson(j, i) = eachField
                                     j = j + 1
                                 Next eachField
                             Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException

@@ -182,7 +182,7 @@ Public Class fAscendants
             Dim iChildCounter As Integer = 0
             Dim iGrandChildCounter As Integer = 0
             Dim iUbg, iUbc As Integer
-            Dim imeID, iRow2n3, m, n As Integer
+            Dim imeID, iRow2n3 As Integer
             Dim sPerson As String = ""
             imeID = gArrPerson(0, iRow)
             ' Both arrays always carry one unused trailing slot, because a match is stored at the

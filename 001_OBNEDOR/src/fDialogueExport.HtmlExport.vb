@@ -123,8 +123,6 @@ Partial Public Class fDialogueExport
             ' reach (6, 32) or the lookups below throw and the catch shows the message.
             ReDim Ancestor(6, 32)
             Ancestor = MakeAncestorArray(6)
-            Dim iPID As Integer
-            iPID = 0
             Dim sTempFileLocation As String
             sTempFileLocation = gsFilePath & "templates\" & sHTM
             If Not My.Computer.FileSystem.FileExists(sTempFileLocation) Then

@@ -15,12 +15,10 @@ Partial Public Class fDialogueExport
         Dim nCorner, nZ As Integer
         Dim nLstTop As Long
         Dim nYInch As Double
-        Dim sDirection As String
         Dim sLineColor, ssex As String
         Dim bUseBackground, bUsePicture, bUseDates As Boolean
         Dim nXSTart, nYSTPad, nPadMax As Integer
         Dim nYEndPad As Double
-        Dim nIDCluster As Integer
         Dim aPath(,), aPitch(), aLastPitch(), aPathChSave() As Integer
         Dim nLastLineStart, nFirstLineStart As Long
         Dim sIndChar, sIndChars As String
@@ -78,8 +76,6 @@ Partial Public Class fDialogueExport
                 nCorner = CInt(ComboBoxCornerRadius.Text)
             End If
 
-            sDirection = "ltr"
-            sDirection = ComboBoxDirection.Text
 
             bUsePicture = True
             If CheckBoxShowPicture.Checked = True Then
@@ -163,9 +159,6 @@ Partial Public Class fDialogueExport
             sLineColor = "(" & btnColorFemale.BackColor.R & ", " & btnColorFemale.BackColor.G & ", " & btnColorFemale.BackColor.B & ")"
             sLineColor2 = "(" & btnColorMale.BackColor.R & ", " & btnColorMale.BackColor.G & ", " & btnColorMale.BackColor.B & ")"
             sFontColor = "(" & btnColorChild1.BackColor.R & ", " & btnColorChild1.BackColor.G & ", " & btnColorChild1.BackColor.B & ")"
-            ' Unlike the other inputs, this has no default for empty text. An empty or non-numeric
-            ' entry leaves it at 0.
-            If IsNumeric(ComboBoxIDClusterSize.Text) Then nIDCluster = ComboBoxIDClusterSize.Text
             sContent = "(" & lblIDCluster.ForeColor.R & ", " & lblIDCluster.ForeColor.G & ", " & lblIDCluster.ForeColor.B & ")"
 
             style = style & "<style>" & vbCrLf

@@ -81,10 +81,9 @@ Partial Public Class fDialogueExport
         ' "&nbsp;" is returned for a non-positive ID or an unknown person, so a table cell is
         ' never completely empty.
         Dim sReturn As String = "&nbsp;"
-        Dim iPicWidthSpacer As Integer = 11
         getPersonFromID = sReturn
         Try
-            Dim p, ip As Integer
+            Dim p As Integer
             p = 0
             If iID > 0 Then
 
@@ -101,7 +100,6 @@ Partial Public Class fDialogueExport
                 End If
 
                 ' the picture ' 
-                iPicWidthSpacer = iPicWidth * 0.1
                 If bPicture Then
 
                     ' add the picture ' 
@@ -174,10 +172,9 @@ endFunction:
     End Function
     Private Function getPersonAndSpousesFromID(ByVal iID As Integer, Optional ByVal bPicture As Boolean = True, Optional ByVal bOneLine As Boolean = False, Optional ByVal bNameOnly As Boolean = False, Optional ByVal iPicWidth As Integer = 40, Optional ByVal bShowDates As Boolean = True, Optional ByVal iClass As Integer = 1, Optional ByVal bSimple As Boolean = False) As String
         Dim sReturn As String = "&nbsp;"
-        Dim iPicWidthSpacer As Integer = 11
         getPersonAndSpousesFromID = sReturn
         Try
-            Dim p, ip As Integer
+            Dim p As Integer
             p = 0
             If iID > 0 Then
 
@@ -192,7 +189,6 @@ endFunction:
                 End If
 
                 ' the picture ' 
-                iPicWidthSpacer = iPicWidth * 0.1
                 If bPicture Then
 
                     ' add the picture ' 
@@ -258,7 +254,7 @@ endFunction:
                 sSpouses = ""
                 sSpouse = ""
                 Dim PID As Integer = 1
-                Dim p1, p2, ip1 As Integer
+                Dim p1, p2 As Integer
                 ' A marriage row can hold the person in either slot. The first pass finds them in
                 ' slot 1 and takes the spouse from slot 2, and the second pass does the reverse.
                 Do ' 1 then  2, 2 then 1
@@ -286,7 +282,6 @@ endFunction:
                             If p > 0 Then
 
                                 ' the picture ' 
-                                iPicWidthSpacer = iPicWidth * 0.1
                                 If bPicture Then
 
                                     ' add the picture ' 
@@ -356,7 +351,7 @@ endFunction:
         getTitleFromID = sTitle
 
         Try
-            Dim p, ip As Integer
+            Dim p As Integer
             p = 0
             If iID > 0 Then
                 p = GetPersonRowFromID(iID)

@@ -235,7 +235,7 @@ Module modCSV
                 ' Kinship column 0 holds the person ID, which is used to find the row in
                 ' gArrPerson.
                 lPersonRow = GetPersonRowFromID(strKinship(0, lRow))
-                sName = CStr(gArrPerson(4, lPersonRow) & " " & gArrPerson(2, lPersonRow))
+                sName = gArrPerson(4, lPersonRow) & " " & gArrPerson(2, lPersonRow)
                 sName = Replace(sName, """", """""")
                 lCol = 0
                 ' Kinship columns 0 to 2 fill the ID, X and Y fields of the header.

@@ -9,8 +9,6 @@ Module ModConvert
                 parser.SetDelimiters(",")
                 Dim currentRow As String()
                 Dim nextField As String
-                Dim sNotes As String = ""
-                Dim sOtherNames As String = ""
                 'create array of correct size
                 ReDim gArrPerson(18, 0)
                 'parse the file and copy it into the array
@@ -19,10 +17,9 @@ Module ModConvert
                         currentRow = parser.ReadFields()
                         iCol = 0
                         For Each nextField In currentRow
-                            sOtherNames = nextField
                             ' Columns are filled by position into the 19 columns set up before the
                             ' loop; ReDim Preserve can only grow the row dimension.
-                            gArrPerson(iCol, iRow) = sOtherNames
+                            gArrPerson(iCol, iRow) = nextField
                             iCol = iCol + 1
                         Next
                         ' Moves other names (column 3) to the front of Notes (column 14) and
