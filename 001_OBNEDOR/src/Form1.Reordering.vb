@@ -104,7 +104,7 @@ Partial Public Class Form1
     Private Sub ToolStripMenuItemImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemImport.Click
 
         Try
-            'Embargo if changes * 04.02.130
+            'Embargo if changes
             If gbChanged = True Then
                 MsgBox("You cannot carry on until your changes have been saved or cancelled.", , "OBNEDOR")
                 Exit Sub
@@ -394,7 +394,7 @@ Partial Public Class Form1
 
 
         Try
-            'Embargo if changes * 04.02.130
+            'Embargo if changes
             If gbChanged = True Then
                 MsgBox("You cannot carry on until your changes have been saved or cancelled.", , "OBNEDOR")
                 Exit Sub
@@ -448,7 +448,7 @@ Partial Public Class Form1
 
         'Contact author
         Try
-            'Embargo if changes * 04.02.130
+            'Embargo if changes
             If gbChanged = True Then
                 MsgBox("You cannot carry on until your changes have been saved or cancelled.", , "OBNEDOR")
                 Exit Sub
@@ -512,7 +512,7 @@ Partial Public Class Form1
         '   .Tag = firstpic
 
         Try
-            'Embargo if changes * 04.02.130
+            'Embargo if changes
             If gbChanged = True Then
                 MsgBox("You cannot carry on until your changes have been saved or cancelled.", , "OBNEDOR")
                 Exit Sub

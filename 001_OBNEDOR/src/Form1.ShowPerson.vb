@@ -296,7 +296,7 @@ lblNextPlaceD:
         ' so an error does not leave it set.
         mbDoubleClickedPerson = True
         Try
-            TextBoxDataGridViewSourceRow.Text = 0           '2.0.20
+            TextBoxDataGridViewSourceRow.Text = 0
             Dim sTemp As String
             Dim iRow As Integer
             Dim j As Integer
@@ -352,10 +352,10 @@ lblNextPlaceD:
                 Call ShowAltNames("PlaceOfDeath", iRow)
                 'End of if-check-altnames-true
 
-                If Len(gArrPerson(7, iRow)) > 3 Then         '1.3.4
+                If Len(gArrPerson(7, iRow)) > 3 Then
                     sTemp = sTemp & " b:" & GetYear(gArrPerson(7, iRow))
                 End If
-                If Len(gArrPerson(9, iRow)) > 3 Then         '1.3.4
+                If Len(gArrPerson(9, iRow)) > 3 Then
                     sTemp = sTemp & " d:" & GetYear(gArrPerson(9, iRow))
                 End If
                 TextBoxName.Text = sTemp
@@ -465,7 +465,6 @@ lblNextPlaceD:
                         ' pointer 4 and history [3,7,9,2,5], visiting row 8 gives [7,9,2,5,8] with
                         ' the pointer still at 4.
                         If giPointer > garrVisitedPerson.GetUpperBound(0) Then
-                            '19 Fix bug where giPointer not within the bounds of the array    2.0.21
                             'Shuffle down by one and set giPointer to be the last item
                             For j = 0 To garrVisitedPerson.GetUpperBound(0) - 1
                                 garrVisitedPerson(j) = garrVisitedPerson(j + 1)
@@ -485,7 +484,7 @@ lblNextPlaceD:
                 ProgressBar1.Visible = False
                 btnStop.Visible = False
                 gbStop = False
-                'We need to make sure that the Sources tab is populated with the relevant links        '1.4.0
+                'We need to make sure that the Sources tab is populated with the relevant links
                 DataGridRowMove(-1)
                 ' The XML view is refreshed only when the tab named TabPage8 is selected.
                 If TabControl1.SelectedTab.Name = "TabPage8" Then
@@ -498,7 +497,6 @@ lblNextPlaceD:
         Catch ex As Exception
             MsgBox("DCP - " & Err.Description)
         End Try
-        'As of 1.0.28 prevent step through from CreateExportData double click person calls
         mbDoubleClickedPerson = False
     End Sub
 
