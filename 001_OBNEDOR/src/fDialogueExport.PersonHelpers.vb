@@ -38,11 +38,11 @@ Partial Public Class fDialogueExport
             Dim ErrorMessage As String = "Unknown error."
 
             Select Case Result
-                Case 2 'ERROR_FILE_NOT_FOUND '' '
+                Case SE_ERR_FNF
                     ErrorMessage = "File not found."
-                Case 31 'SE_ERR_NOASSOC'' '
+                Case SE_ERR_NOASSOC
                     ErrorMessage = "No file association found."
-                Case 8 'ERROR_NOT_ENOUGH_MEMORY''
+                Case SE_ERR_OOM
                     ErrorMessage = "Out of memory."
             End Select
 

@@ -74,7 +74,7 @@ Public Class fclsChildAddMarriage
 
     Private Sub fclsChildAddMarriage_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sPossSex As String, iRow As Integer
-        '1. Partners are of the opposite sex to the person we're showing
+        'Partners are of the opposite sex to the person we're showing
         If gArrPerson(6, giFocalRow) = "M" Then sPossSex = "F" Else sPossSex = "M"
         'Populate list of marriage partners
         For iRow = 1 To gArrPerson.GetUpperBound(1) 'Start at 1 to ignore the dummy row 0.
