@@ -93,10 +93,8 @@ Partial Module Module1
             For Each dir As String In My.Computer.FileSystem.GetDirectories( _
                 gsFilePath & "families\")
                 ' Mid is 1-based and the prefix is gsFilePath plus "families\" (9 characters), so
-                ' starting at Len(gsFilePath)+10 gives the bare folder name. With gsFilePath
-                ' "C:\OBNEDOR\" (8 chars) the name starts at character 18. This ties giMaxRecords to
-                ' that prefix length.
-                s = UCase(Mid(dir, Len(gsFilePath) + giMaxRecords))
+                ' starting at Len(gsFilePath)+10 gives the bare folder name.
+                s = UCase(Mid(dir, Len(gsFilePath) + 10))
 
                 If s = strIn Then
                     Return True

@@ -139,10 +139,10 @@ Partial Module Module1
 
                         Icol = 0 : sTagName = "ID"
                         strOut = "|Lperson ID=" & """" & gArrPerson(Icol, j) & """" & "|R" & vbLf
-                        ' Entries 1 to giMaxRecords (10) are plain fields. Entries 11 to 13 go
+                        ' Entries 1 to 10 are plain fields. Entries 11 to 13 go
                         ' inside DisplayOptions and 14 is CustomFields, so the loop bounds must
                         ' change together with the table.
-                        For i = 1 To giMaxRecords
+                        For i = 1 To 10
                             Icol = CInt(ArrXMLFields(0, i))
                             sTagName = ArrXMLFields(1, i)
                             strOut = strOut & "|L" & sTagName & "|R" & gArrPerson(Icol, j) & "|L/" & sTagName & "|R" & vbLf
