@@ -190,7 +190,7 @@ Public Class OnlineTests
     <Fact>
     Public Sub UploadDataHidesTheNamesOfTheLiving()
         NewDataFolder()
-        Dim sData = CStr(Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")) & "/OBNEDOR/"
+        Dim sData = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME") & "/OBNEDOR/"
         Directory.CreateDirectory(sData & "upload")
         Directory.CreateDirectory(sData & "families/Sample_Data")
         File.WriteAllText(sData & "xyprivacy.cnf", "ReplaceForenames=1" & vbCrLf & "ReplaceForenamesWith=hidden" & vbCrLf)
