@@ -127,12 +127,17 @@ Public Class PrintTests
                                       Click(f, sButton)
                                   Next
                               End Sub)
-            Pump(500)
-            Dim aOpened() As String = File.ReadAllLines(sOpened)
-            For i As Integer = 0 To aButtons.Length - 1
-                Dim sFile As String = MyFiles() & "Ann Smith b1980" & aButtons(i).Substring(3) & ".htm"
+            ' Each browser runs on its own, so the addresses come in any order and may take a while.
+            Dim dEnd As Date = Now.AddSeconds(10)
+            Do While (Not File.Exists(sOpened) OrElse File.ReadAllLines(sOpened).Length < aButtons.Length) AndAlso Now < dEnd
+                Pump(100)
+            Loop
+            Dim aOpened = File.ReadAllLines(sOpened).Select(Function(s) s.Replace("\", "/")).ToList()
+            Assert.Equal(aButtons.Length, aOpened.Count)
+            For Each sButton In aButtons
+                Dim sFile As String = MyFiles() & "Ann Smith b1980" & sButton.Substring(3) & ".htm"
                 Assert.Contains("George Smith", File.ReadAllText(sFile))
-                Assert.Equal("file:///" & sFile, aOpened(i).Replace("\", "/"))
+                Assert.Contains("file:///" & sFile, aOpened)
             Next
         Finally
             CloseAll()

@@ -28,8 +28,10 @@ Public Class ReadGedcomTests
         Return Environment.GetEnvironmentVariable("XDG_CONFIG_HOME") & "/OBNEDOR/families/" & sName & "/"
     End Function
 
+    ''' <summary>The GEDCOM file, alone in a new folder for the Open dialog to list.</summary>
     Private Function WriteGedcom(ByVal sText As String) As String
-        Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ged")
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "obnedor-gedcom-" & Guid.NewGuid().ToString("N"), "family.ged")
+        Directory.CreateDirectory(Path.GetDirectoryName(sFile))
         File.WriteAllText(sFile, sText.Replace("|", vbCrLf) & vbCrLf)
         Return sFile
     End Function

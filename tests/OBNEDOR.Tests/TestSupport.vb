@@ -74,21 +74,24 @@ Public Module TestSupport
     End Sub
 
     ''' <summary>
-    ''' The next Open or Save file dialog goes to the file's folder, then gets its name typed in and
-    ''' confirmed. Mono's dialog may start in a folder it remembers that is gone (then it hangs on a
-    ''' full path) or still be making thumbnails, so each step waits a little.
+    ''' The next Open file dialog goes to the file's folder, then gets its name typed in and
+    ''' confirmed once the folder's list shows the file. Mono's dialog may start in a folder it
+    ''' remembers that is gone (then it hangs on a full path) or still be making thumbnails, so the
+    ''' first step waits a little. Keep the file in a small folder of its own: listing a large one
+    ''' that other programs change, such as /tmp, can end the dialog.
     ''' </summary>
     Public Sub ChooseFile(ByVal sPath As String)
         OnForm("DialogForm", Sub(f)
                                  Dim cbo = f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                                 Dim btn = f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save")
+                                 Dim btn = f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open")
+                                 Dim lv = f.Controls.OfType(Of ListView)().First()
                                  cbo.Text = Path.GetDirectoryName(sPath) & "/"
                                  Dim dGo As Date = Now.AddMilliseconds(300)
                                  OnCondition(Function() Now > dGo, Sub()
                                                                         btn.PerformClick()
                                                                         cbo.Text = Path.GetFileName(sPath)
-                                                                        Dim dOpen As Date = Now.AddMilliseconds(300)
-                                                                        OnCondition(Function() Now > dOpen, Sub() btn.PerformClick())
+                                                                        OnCondition(Function() lv.Items.Cast(Of ListViewItem)().Any(Function(i) i.Text = Path.GetFileName(sPath)),
+                                                                                    Sub() btn.PerformClick())
                                                                     End Sub)
                              End Sub)
     End Sub
@@ -129,8 +132,10 @@ Public Module TestSupport
                 f.BeginInvoke(a, f)
             End If
         Next
+        ' With no form open, a condition that a failed test left waits until ResetProgram drops it:
+        ' an error in this tick would stop the timer for good under Mono.
         For Each kv In Conditions.ToList()
-            If kv.Key.Invoke() Then
+            If Application.OpenForms.Count > 0 AndAlso kv.Key.Invoke() Then
                 Conditions.Remove(kv)
                 Application.OpenForms(0).BeginInvoke(kv.Value)
             End If
