@@ -356,13 +356,13 @@ Public Class Form1
             Dim i1 As Integer = InStr(sIn, "/", CompareMethod.Binary)
 
             '------Note that people don't always have two names
-            '------So 'Cromwell/' needs i1 = 0 and i2 = 0
+            '------So 'Cromwell/', with one slash, is taken as a name with none
             Dim i2 As Integer = InStrRev(sIn, "/", , CompareMethod.Binary)
 
-            If i1 = 0 Or i2 = 0 Then
+            If i1 = i2 Then
                 '------Handles some names with crazy use of /
                 garrPerson(2, iRow) = ""
-                ' Without any slash, the whole text is taken as forenames and the surname is
+                ' Without two slashes, the whole text is taken as forenames and the surname is
                 ' empty.
                 garrPerson(4, iRow) = sIn
             ElseIf i1 < 3 Then

@@ -6,7 +6,7 @@ Public Class ReadGedcomTests
         "0 @I1@ INDI|1 NAME John /Smith/|1 SEX M|1 BIRT|2 DATE 1 JAN 1900|2 PLAC London|1 FAMS @F1@|1 OBJE|2 FILE photo.jpg|2 TITL John photo|" &
         "0 @I2@ INDI|1 NAME Mary /Jones/|1 SEX F|1 FAMS @F1@|" &
         "0 @I3@ INDI|1 NAME Tom /Smith/|1 SEX M|1 FAMC @F1@|1 FAMS @F2@|1 FAMS @F3@|" &
-        "0 @I4@ INDI|1 NAME Ann /Brown/|1 SEX F|1 FAMS @F2@|" &
+        "0 @I4@ INDI|1 NAME Ann /Brown/|1 SEX F|1 FAMS @F2@|0 @I5@ INDI|1 NAME Cromwell/|1 SEX M|" &
         "0 @F1@ FAM|1 HUSB @I1@|1 WIFE @I2@|1 CHIL @I3@|1 MARR|2 DATE 1925|" &
         "0 @F2@ FAM|1 HUSB @I3@|1 WIFE @I4@|" &
         "0 @F3@ FAM|1 HUSB @I3@|1 NOTE second wife unknown|" &
@@ -51,6 +51,8 @@ Public Class ReadGedcomTests
             Assert.Contains("Finished importing", Messages)
             Dim sPeople As String = File.ReadAllText(sFolder & "person.xyt")
             Assert.Contains("""3"","""",""Smith"","""",""Tom""", sPeople)
+            ' A name with one slash is taken whole as the forenames.
+            Assert.Contains("""5"","""","""","""",""Cromwell/""", sPeople)
             Assert.Contains("""1"",""1"",""2"",""1925""", File.ReadAllText(sFolder & "marriage.xyt"))
             Assert.Contains("""2"",""3"",""4""", File.ReadAllText(sFolder & "marriage.xyt"))
             ' The source whose link ID is 0 is written as well as its link row.
