@@ -479,8 +479,8 @@ Partial Module Module1
                             Dim iCutpos As Integer = 1
                             sNote = gArrMarriage(5, iPerson)
                             ' Line breaks are turned into CONT lines before wrapping, so the 220
-                            ' count includes the inserted "2 CONT " text.
-                            sNote = Replace(sNote, vbCrLf, vbCrLf & "2 CONT ")
+                            ' count includes the inserted "3 CONT " text.
+                            sNote = Replace(sNote, vbCrLf, vbCrLf & "3 CONT ")
                             iCutpos = 1
                             While iCutpos > 0
                                 ' Cuts at the last space at or before position 220. The space
@@ -488,11 +488,11 @@ Partial Module Module1
                                 ' apart.
                                 iCutpos = InStrRev(sNote, " ", 220)
                                 If iCutpos > 0 Then 'Found a space before position 220
-                                    writer.WriteLine("2 CONC " & Left(sNote, iCutpos))
+                                    writer.WriteLine("3 CONC " & Left(sNote, iCutpos))
                                     sNote = Mid(sNote, iCutpos + 1)
                                 End If
                             End While
-                            writer.WriteLine("2 CONC " & sNote)
+                            writer.WriteLine("3 CONC " & sNote)
                         End If
                     End If
                 End If

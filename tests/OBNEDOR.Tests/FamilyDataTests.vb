@@ -200,6 +200,8 @@ Public Class FamilyDataTests
         Dim f1 = StartForm1()
         Try
             NewSmithFamily(f1, "Smith")
+            Dim aMarriages = CType(Global_("gArrMarriage"), String(,))
+            aMarriages(5, 1) = "Wed at noon" & vbCrLf & "in the rain"
             AnswerInputBox("smith")
             Click(f1, "ToolStripMenuItemExportGedcom")
             Pump(200)
@@ -210,6 +212,8 @@ Public Class FamilyDataTests
             Assert.Contains("1 NAME Tom /Smith/", sText)
             Assert.Contains("1 SEX F", sText)
             Assert.Contains(String.Join(Environment.NewLine, "0 @F1@ FAM", "1 HUSB @I1@", "1 WIFE @I2@", "1 CHIL @I3@"), sText)
+            ' The marriage note's text lies one level below its NOTE line.
+            Assert.Contains(String.Join(Environment.NewLine, "2 NOTE", "3 CONC Wed at noon" & vbCrLf & "3 CONT in the rain"), sText)
 
             Dim rg As New ReadGedcom.Form1
             rg.Show()
