@@ -61,6 +61,7 @@ Public Class frmOpenFile
 
     Private Sub ListBox1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
         Dim sPath As String
+        If Me.ListBox1.SelectedItem Is Nothing Then Exit Sub
         If Microsoft.VisualBasic.Left(Me.ListBox1.SelectedItem.ToString, 6) = "links\" Then
             sPath = gsFamilyPath & Me.ListBox1.SelectedItem.ToString
         Else
@@ -71,6 +72,8 @@ Public Class frmOpenFile
 
     Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
         Dim sPath As String
+        ' Clearing the list leaves no item selected.
+        If Me.ListBox1.SelectedItem Is Nothing Then Exit Sub
 
         If Microsoft.VisualBasic.Left(Me.ListBox1.SelectedItem.ToString, 6) = "links\" Then
             sPath = gsFamilyPath & Me.ListBox1.SelectedItem.ToString
@@ -162,7 +165,7 @@ Public Class frmOpenFile
     End Sub
 
     Private Sub PictureBox1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.DoubleClick
-        EnlargePicture(Me.ListBox1.SelectedItem.ToString)
+        ListBox1_DoubleClick(sender, e)
     End Sub
 
     Private Sub btnSourceFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSourceFind.Click

@@ -253,6 +253,11 @@ Public Class SourceTests
             Dim lb = CType(Member(fo, "ListBox1"), ListBox)
             Assert.Equal(1, lb.Items.Count)
             Assert.NotNull(CType(Member(fo, "PictureBox1"), PictureBox).Image)
+            ' A file filter that matches nothing empties the list; the picture is still there to double-click.
+            CType(Member(fo, "TextBoxSourceFind"), TextBox).Text = "zzz"
+            Click(fo, "btnSourceFileFind")
+            Assert.Equal(0, lb.Items.Count)
+            CallMethod(fo, "PictureBox1_DoubleClick", fo, EventArgs.Empty)
         Finally
             CloseAll()
         End Try
