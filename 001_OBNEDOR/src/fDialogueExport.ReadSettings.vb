@@ -111,8 +111,8 @@ Partial Public Class fDialogueExport
 
                             Case "ComboBoxIDClusterSize"
                                 ' Setting Text fires ComboBoxIDClusterSize_TextChanged, which
-                                ' rebuilds the label font. A value that Val turns into 0 makes
-                                ' that font size invalid.
+                                ' rebuilds the label font. A value that Val turns into 0 leaves
+                                ' the font as it was.
                                 ComboBoxIDClusterSize.Text = Val(Trim(Mid(sLine, lPos + 1)))
 
                         End Select
@@ -158,9 +158,13 @@ Partial Public Class fDialogueExport
     End Sub
 
     Private Sub ComboBoxIDClusterSize_TextChanged(sender As System.Object, e As System.EventArgs) Handles ComboBoxIDClusterSize.TextChanged
-        ' CInt rounds to an even whole number, so "10.5" gives 10. The text must be numeric and
-        ' above 0, and no Try guards this.
-        Me.lblIDCluster.Font = New Font(Me.lblIDCluster.Font.FontFamily, CInt(Me.ComboBoxIDClusterSize.Text), Me.lblIDCluster.Font.Style)
+        ' CInt rounds to an even whole number, so "10.5" gives 10. Text that is empty, not numeric
+        ' or not above 0 leaves the label's font as it was.
+        Try
+            Me.lblIDCluster.Font = New Font(Me.lblIDCluster.Font.FontFamily, CInt(Me.ComboBoxIDClusterSize.Text), Me.lblIDCluster.Font.Style)
+        Catch ex As Exception
+
+        End Try
     End Sub
 
     Private Sub btnGoPro_Click(sender As System.Object, e As System.EventArgs) Handles btnGoPro.Click

@@ -187,12 +187,16 @@ Public Class PrintTests
             Assert.Contains("ComboBoxGenBefore=4", File.ReadAllText(CStr(Global_("gsFilePath")).Replace("\", "/") & "printsettings.cnf"))
             Dim sGenBefore As String = ""
             Dim bDates As Boolean
+            Dim exSize As Exception = Nothing
             OnPrintDialog(f1, Sub(f)
                                   sGenBefore = CType(Member(f, "ComboBoxGenBefore"), ComboBox).Text
                                   bDates = CType(Member(f, "CheckBoxShowDates"), CheckBox).Checked
+                                  exSize = Record.Exception(Sub() CType(Member(f, "ComboBoxIDClusterSize"), ComboBox).Text = "")
                               End Sub)
             Assert.Equal("4", sGenBefore)
             Assert.True(bDates)
+            ' An empty size box leaves the ID cluster label's font as it was.
+            Assert.Null(exSize)
         Finally
             CloseAll()
         End Try
