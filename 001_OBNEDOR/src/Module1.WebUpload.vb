@@ -151,7 +151,7 @@ Partial Module Module1
                             strToWrite = strToWrite & """" & StripQuotes(gArrPerson(2, i)) & ""","
                         End If
 
-                        'Forename
+                        'Custom fields (column 3), hidden as the family name is
                         If gArrPerson(3, i) = "" Then
                             strToWrite = strToWrite & """" & StripQuotes(gArrPerson(3, i)) & ""","
                         ElseIf iYearDOB = 0 And iYearDOD = 0 And bAssumeUpdatedAreliving Then
@@ -162,7 +162,7 @@ Partial Module Module1
                             strToWrite = strToWrite & """" & StripQuotes(gArrPerson(3, i)) & ""","
                         End If
 
-                        'Sex 
+                        'Forenames (column 4)
                         If iYearDOB = 0 And iYearDOD = 0 And bAssumeUpdatedAreliving Then
                             strToWrite = strToWrite & """" & StripQuotes(gArrPerson(4, i)) & ""","
                         ElseIf bNotDead And bReplaceForenames Then
